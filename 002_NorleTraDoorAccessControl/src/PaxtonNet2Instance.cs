@@ -1,0 +1,1079 @@
+using Paxton.Net2.OemClientLibrary;
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
+using System.Diagnostics;
+using System.Linq;
+
+namespace NorleTra.DoorAccessControl
+{
+    public class PaxtonNet2Instance : IDoorAccessControl
+    {
+        OemClient PaxtonNet2OemClient { get; set; }
+
+        // Returns the Paxton connection to enable it to be used.
+        // Means we can establish it once during the program and continue to use that connection pool.
+        public OemClient GetDoorAccessControlInstance()
+        {
+            return PaxtonNet2OemClient;
+        }
+
+        public event EventHandler<DoorEventArgs> AccessEvent;
+        public event EventHandler<Net2OemDisconnectedEventArgs> DisconnectedEvent;
+        public event EventHandler<Net2OemReconnectedEventArgs> ReconnectedEvent;
+        public event DoorControlCreatedEventHandler DoorControlCreated;
+
+        public void CreateInstance(string RemoteHost, int RemotePort, string Username, string Password)
+        {
+            EventArguments.InstanceCreatedEventArgs args = new EventArguments.InstanceCreatedEventArgs();
+            try
+            {
+                PaxtonNet2OemClient = new OemClient(RemoteHost, RemotePort);
+
+                // authenticate user
+                EventArguments.InstanceCreatedEventArgs authenticatedArgs = AuthenticateUserAccount(Username, Password);
+                if (!authenticatedArgs.Success)
+                {
+                    args.Success = authenticatedArgs.Success;
+                    args.Exception = authenticatedArgs.Exception;
+                }
+                else
+                {
+                    args.Success = authenticatedArgs.Success;
+                    args.Exception = authenticatedArgs.Exception;
+
+                    // create listeners for server events (server disconnected & reconnected)
+                    CreateServerListeners();
+                }
+            }
+            catch (Exception ex)
+            {
+                args.Success = false;
+                args.Exception = "Exception creating Paxton instance: " + ex.Message + " ";
+            }
+            finally
+            {
+                DoorControlCreated?.Invoke(args);
+            }
+        }
+
+        private string PaxtonSystemName = "Paxton_Net2";
+
+        public PaxtonNet2Instance()
+        {}
+
+        // Creates event listener for door associated with each card reader.
+        public void CreateDoorListener(List<int> DoorId)
+        {
+            foreach (int id in DoorId)
+            {
+                PaxtonNet2OemClient.StopMonitoringAcu(id);
+                PaxtonNet2OemClient.MonitorAcu(id);
+            }
+
+            // removes any old handler which would end up duplicating events - just to be careful as we don't want to have two sets of listeners on the event args
+            PaxtonNet2OemClient.Net2AccessEvent -= new OemClient.Net2AcuEventHandler(oemClient_Net2AccessEvent);
+            PaxtonNet2OemClient.Net2AccessEvent += new OemClient.Net2AcuEventHandler(oemClient_Net2AccessEvent);
+        }
+
+        // Creates listeners for the server disconnecting and reconnecting.
+        public void CreateServerListeners()
+        {
+            // removes any old handler which would end up duplicating events - just to be careful as we don't want to have two sets of listeners on the event args
+            PaxtonNet2OemClient.Net2ServerReconnected -= new OemClient.Net2ServerReconnectedHandler(Net2ServerReconnected);
+            PaxtonNet2OemClient.Net2ServerReconnected += new OemClient.Net2ServerReconnectedHandler(Net2ServerReconnected);
+
+            // removes any old handler which would end up duplicating events - just to be careful as we don't want to have two sets of listeners on the event args
+            PaxtonNet2OemClient.Net2ServerDisconnected -= new OemClient.Net2ServerDisconnectedHandler(Net2ServerDisconnected);
+            PaxtonNet2OemClient.Net2ServerDisconnected += new OemClient.Net2ServerDisconnectedHandler(Net2ServerDisconnected);
+        }
+
+        // Triggered by the oemClient server disconnecting
+        private void Net2ServerDisconnected(object sender, Net2OemDisconnectedEventArgs e)
+        {
+            Debug.WriteLine("oemClient_Net2ServerDisconnected: " + e.ThisEventTime.ToString());
+            DisconnectedEvent?.Invoke(this, new Net2OemDisconnectedEventArgs(DateTime.Now, PaxtonNet2OemClient.ServerHostName));
+        }
+
+        // Triggered by the oemClient server reconnecting
+        private void Net2ServerReconnected(object sender, Net2OemReconnectedEventArgs e)
+        {
+            Debug.WriteLine("oemClient_Net2ServerReconnected: " + e.ThisEventTime.ToString());
+            ReconnectedEvent?.Invoke(this, new Net2OemReconnectedEventArgs(PaxtonNet2OemClient.ServerHostName, e.ReAuthenticationRequired));
+        }
+
+        // Triggered as a result of any event generated by the Paxton Net2 software - e.g. door open, door open grant etc.
+        private void oemClient_Net2AccessEvent(object sender, IEventView e)
+        {
+            if (e.UserId > 0)
+            {
+                SelvoNia.DoorAccessControl.EventEntry eventEntry = ConvertEventViewToEventEntry(e);
+                if (CheckEventToConfirmValidDoorOpenedEvent(eventEntry))
+                {
+                    try
+                    {
+                        AccessEvent?.Invoke(this, new DoorEventArgs(e));
+                    }
+                    catch (Exception ex)
+                    {
+                        Debug.WriteLine("oemClient_Net2DoorAccessEven Error: " + ex.Message);
+                    }
+                }
+            }
+        }
+
+        // Called when connecting to the Paxton Net2 server
+        private EventArguments.InstanceCreatedEventArgs AuthenticateUserAccount(string Username, string Password)
+        {
+            EventArguments.InstanceCreatedEventArgs returnArgs = new EventArguments.InstanceCreatedEventArgs();
+
+            try
+            {
+                // Check valid user in PaxtonNet user list.
+                IOperators paxtonOperators = PaxtonNet2OemClient.GetListOfOperators();
+                Dictionary<int, string> operators = paxtonOperators?.UsersDictionary();
+
+                if (operators == null)
+                {
+                    returnArgs.Success = false;
+                    returnArgs.Exception = "Failed to get list of Paxton operators - check Paxton Host & Port entered correctly";
+                    return returnArgs;
+                }
+
+                int UserID = -1;
+
+                foreach (int key in operators.Keys)
+                {
+                    if (operators[key].ToLower() == Username.ToLower()) { UserID = key; }
+                }
+
+                // Try to authenticate the user - connect
+                if (UserID > -1)
+                {
+                    Dictionary<string, int> Authenticated = PaxtonNet2OemClient.AuthenticateUser(UserID, Password);
+
+                    if (Authenticated == null)
+                    {
+                        returnArgs.Success = false;
+                        returnArgs.Exception = "Could not connect to Paxton account - password may be incorrect";
+                        return returnArgs;
+                    }
+
+                    returnArgs.Success = true;
+                    returnArgs.Exception = "Successfully obtained Paxton operator account";
+                    return returnArgs;
+                }
+                else
+                {
+                    returnArgs.Success = false;
+                    returnArgs.Exception = "Could not find user '" + Username + "' in Paxton list of accounts";
+                    return returnArgs;
+                }
+            }
+            catch (Exception ex)
+            {
+                returnArgs.Success = false;
+                returnArgs.Exception = "Exception occurred authenticating Paxton user account: " + ex.Message;
+                return returnArgs;
+            }
+        }
+
+        public SelvoNia.DoorAccessControl.User GetUser(int userId)
+        {
+            try
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + string.Format("{0}", userId)).UsersList();
+
+                if (users.Count != 1)
+                {
+                    return null;
+                }
+
+                IUserView user = users[userId];
+                SelvoNia.DoorAccessControl.User doorSolutionUser = new SelvoNia.DoorAccessControl.User();
+                
+                doorSolutionUser.Id = user.UserId;
+                doorSolutionUser.ActiveAccount = IsActiveAccount(user);
+                doorSolutionUser.FirstName = user.FirstName;
+                doorSolutionUser.MiddleName = user.MiddleName;
+                doorSolutionUser.Surname = user.Surname;
+                doorSolutionUser.MobileNo = user.Field8_50; // in the custom field spot in Paxton database
+                doorSolutionUser.Email = user.Field9_50;  // in the custom field spot in Paxton database
+                doorSolutionUser.Address = user.Field1_100 + " " + user.Field2_100 + " " + user.Field3_50;
+                doorSolutionUser.County = user.Field4_50;
+                doorSolutionUser.PostCode = user.Field5_50;
+                doorSolutionUser.CarRegistration = user.Field12_50; // in the custom field spot in Paxton database
+                doorSolutionUser.StaffPosition = user.Field10_50; // in the custom field spot in Paxton database
+                doorSolutionUser.StartDate = user.ActivationDate;
+                doorSolutionUser.EndDate = user.ExpiryDate;
+                doorSolutionUser.Department = user.Department;
+
+                return doorSolutionUser;
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return null;
+            }
+        }
+
+        private static bool IsActiveAccount(IUserView paxtonUser)
+        {
+            DateTime _defaultEndDate = new DateTime(1, 1, 1);
+
+            // Inactive if current date/time is not within the range of Activation Date & Future Exiry Date
+            if (paxtonUser.ActivationDate > DateTime.Now && paxtonUser.ActivationDate != _defaultEndDate) { return false; }
+            else if (paxtonUser.ExpiryDate < DateTime.Now && paxtonUser.ExpiryDate != _defaultEndDate) { return false; }
+
+            return true;
+        }
+        public List<SelvoNia.DoorAccessControl.User> GetUsers(bool ActiveUsersOnly)
+        {
+            List<SelvoNia.DoorAccessControl.User> users = new List<SelvoNia.DoorAccessControl.User>();
+
+            try
+            {
+                IUsers paxtonUsers;
+
+                if (ActiveUsersOnly)
+                {
+                    paxtonUsers = PaxtonNet2OemClient.ViewUserRecords("active='true'");
+                }
+                else
+                {
+                    paxtonUsers = PaxtonNet2OemClient.ViewUserRecords("");
+                }
+                foreach (KeyValuePair<int, IUserView> user in paxtonUsers.UsersList())
+                {
+                    users.Add(new SelvoNia.DoorAccessControl.User()
+                    {
+                        Id = user.Value.UserId,
+                        ActiveAccount = IsActiveAccount(user.Value),
+                        FirstName = user.Value.FirstName,
+                        MiddleName = user.Value.MiddleName,
+                        Surname = user.Value.Surname,
+                        MobileNo = user.Value.Field8_50, // in the custom field spot in Paxton database
+                        Email = user.Value.Field9_50,  // in the custom field spot in Paxton database
+                        Address = user.Value.Field1_100 + " " + user.Value.Field2_100 + " " + user.Value.Field3_50,
+                        County = user.Value.Field4_50,
+                        PostCode = user.Value.Field5_50,
+                        CarRegistration = user.Value.Field12_50, // in the custom field spot in Paxton database
+                        StaffPosition = user.Value.Field10_50, // in the custom field spot in Paxton database
+                        StartDate = user.Value.ActivationDate,
+                        EndDate = user.Value.ExpiryDate,
+                        Department = user.Value.Department
+                    });
+                }
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+            }
+
+            return users;
+        }
+
+        public int CreateUserInDoorAccessDatabase(SelvoNia.DoorAccessControl.User userAccount, int departmentId, int accessLevel)
+        {
+            try
+            {
+                int DoorSolutionUserId = PaxtonNet2OemClient.AddNewUser(accessLevel, departmentId, true, false,
+                    userAccount.FirstName, userAccount.MiddleName, userAccount.Surname, "", "", userAccount.PinCode,
+                    "", userAccount.StartDate, userAccount.TokenId, userAccount.TokenTypeId, userAccount.ActiveAccount, "", userAccount.EndDate, null);
+
+                // If not -101 then successfully added to database - log an event
+                if (DoorSolutionUserId != -101)
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.OemClientConnectionCreateUserFailed_570, EventViewEnums.Net2EventSubTypes.NotApplicable_590, 0, 0, PaxtonNet2OemClient.CurrentUserID.ToString(), userAccount.TokenId, userAccount.FirstName + " " + userAccount.Surname);
+                    return DoorSolutionUserId;
+                }
+                return -101;
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return -101;
+            }
+        }
+
+        public bool DisableUserFromDoorAccessDatabase(int userId)
+        {
+            try
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + userId.ToString()).UsersList();
+                if (users.Count != 1)
+                {
+                    return false;
+                }
+
+                IUserView user = users[userId];
+
+                // Toggle the alarm user setting to force a change, before restoring it
+                bool alarmUser = user.AlarmUser;
+
+                // Flipping the alarm user to force a change - with an expiry date of yesterday
+                PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, !alarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Now.AddDays(-1), null);
+
+                // restore back to original setting but with disabled account via an expiry date in the past
+                return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, alarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Now.AddDays(-1), null);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public bool EnableUserInDoorAccessDatabase(int userId)
+        {
+            try
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + userId.ToString()).UsersList();
+                if (users.Count != 1)
+                {
+                    return false;
+                }
+
+                IUserView user = users[userId];
+
+                bool alarmUser = user.AlarmUser;
+
+                // Flipping the alarm user to force a change - with the expiry date cleared
+                PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, !alarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Parse("0001-01-01"), null);
+
+                // restore back to original setting with the expiry date cleared
+                return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, alarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Parse("0001-01-01"), null);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public bool UpdateUserInDoorAccessDatabase(int doorAccessControlId, SelvoNia.DoorAccessControl.User norletraUser, DateTime disableAccount)
+        {
+            try
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + doorAccessControlId.ToString()).UsersList();
+                if (users.Count == 1)
+                {
+                    IUserView user = users[doorAccessControlId];
+
+                    bool alarmUser = user.AlarmUser;
+
+                    PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId,
+                        user.AntiPassbackUser, !alarmUser, norletraUser.FirstName, norletraUser.MiddleName, norletraUser.Surname,
+                        "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
+                        true, "", disableAccount, null);
+
+                    bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId,
+                        user.AntiPassbackUser, alarmUser, norletraUser.FirstName, norletraUser.MiddleName, norletraUser.Surname,
+                        "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
+                        true, "", disableAccount, null);
+
+                    return result;
+                }
+                return false;
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public bool DeleteUserFromDoorAccessDatabase(int doorSolutionUserId)
+        {
+            try
+            {
+                if (PaxtonNet2OemClient.PurgeUser(doorSolutionUserId))
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.OemClientConnectionCreateUserFailed_570, EventViewEnums.Net2EventSubTypes.OfflineUserUpdateFailed_592, 0, 0, PaxtonNet2OemClient.CurrentUserID.ToString(), 0, "User " + doorSolutionUserId.ToString() + " deleted");
+                    return true;
+                }
+                AddPaxtonEventLog(EventViewEnums.Net2EventTypes.OemClientConnectionCreateUserFailed_570, EventViewEnums.Net2EventSubTypes.OfflineUserUpdateFailed_592, 0, 0, PaxtonNet2OemClient.CurrentUserID.ToString(), 0, "User " + doorSolutionUserId.ToString() + " could not be deleted");
+                return false;
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public List<SelvoNia.DoorAccessControl.Reader> GetListOfReaders()
+        {
+            List<SelvoNia.DoorAccessControl.Reader> readers = new List<SelvoNia.DoorAccessControl.Reader>();
+
+            try
+            {
+                DataSet _dataSet = PaxtonNet2OemClient.QueryDb("select SerialNumber, SubAddress, PeripheralName from PeripheralNames where SubAddress <> 0 order by SerialNumber, SubAddress");
+
+                foreach (DataRow row in _dataSet.Tables[0].Rows)
+                {
+                    readers.Add(new SelvoNia.DoorAccessControl.Reader()
+                    {
+                        DoorId = row["SerialNumber"].ToString(),
+                        SubAddressId = row["SubAddress"].ToString(),
+                        ReaderName = row["PeripheralName"].ToString()
+                    });
+                }
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+            }
+
+            return readers;
+        }
+
+        public List<SelvoNia.DoorAccessControl.Door> GetListOfDoors()
+        {
+            List<SelvoNia.DoorAccessControl.Door> doors = new List<SelvoNia.DoorAccessControl.Door>();
+
+            try
+            {
+                IDoors paxtonDoors = PaxtonNet2OemClient.ViewDoors();
+
+                foreach (IDoorView door in paxtonDoors.DoorsList())
+                {
+                    doors.Add(new SelvoNia.DoorAccessControl.Door()
+                    {
+                        DatabaseId = door.Id,
+                        DeviceId = door.Address,
+                        Name = door.Name
+                    });
+                }
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+            }
+
+            return doors;
+        }
+
+        public bool OpenDoor(int DoorId, string PersonName)
+        {
+            try
+            {
+                // Open the door, log the event then return true/false
+                if (PaxtonNet2OemClient.OpenDoor(DoorId))
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.AutoExit_577, EventViewEnums.Net2EventSubTypes.NotApplicable_0, 0, 0, null, 0, "Door " + DoorId.ToString() + " opened for " + PersonName);
+                    return true;
+                }
+                AddPaxtonEventLog(EventViewEnums.Net2EventTypes.AutoExit_577, EventViewEnums.Net2EventSubTypes.NotApplicable_0, 0, 0, null, 0, "Door " + DoorId.ToString() + " could not be opened for " + PersonName);
+                return false;
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public bool OpenDoor(int UserId, int DoorId, string PersonName)
+        {
+            try
+            {
+                bool permittedThroughDoor = PaxtonNet2OemClient.IsUserPermittedThroughDoor(UserId, DoorId, 0, DateTime.Now);
+
+                if (!permittedThroughDoor)
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.DoorOpenAborted_16, EventViewEnums.Net2EventSubTypes.NotApplicable_0, DoorId, 0, UserId.ToString(), 0, "User not permitted through this door at this time");
+                    return false;
+                }
+
+                // Open the door, log the event then return true/false
+                if (PaxtonNet2OemClient.OpenDoor(DoorId))
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.PermissionGranted_15, EventViewEnums.Net2EventSubTypes.NotApplicable_0, DoorId, 0, UserId.ToString(), 0);
+                    return true;
+                }
+                else
+                {
+                    AddPaxtonEventLog(EventViewEnums.Net2EventTypes.DoorOpenAborted_16, EventViewEnums.Net2EventSubTypes.NotApplicable_0, DoorId, 0, UserId.ToString(), 0, "Door could not be opened for " + PersonName);
+                    return false;
+                }
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public List<SelvoNia.DoorAccessControl.Token> GetListOfTokens()
+        {
+            return GetListOfTokens(null);
+        }
+
+        public List<SelvoNia.DoorAccessControl.Token> GetListOfTokens(string userId)
+        {
+            List<SelvoNia.DoorAccessControl.Token> tokens = new List<SelvoNia.DoorAccessControl.Token>();
+
+            try
+            {
+                string query = "select UserID, CardNumber from Cards where CardNumber < 100000000";
+
+                if (!String.IsNullOrEmpty(userId))
+                {
+                    int parsedUserId;
+                    if (!int.TryParse(userId, out parsedUserId))
+                        return tokens;
+                    query = query + " and UserID = " + parsedUserId.ToString();
+                }
+
+                query = query + " order by UserId, CardNumber";
+
+                DataSet queryResult = PaxtonNet2OemClient.QueryDb(query);
+
+                foreach (DataRow row in queryResult.Tables[0].Rows)
+                {
+                    tokens.Add(new SelvoNia.DoorAccessControl.Token()
+                    {
+                        UserId = row["UserID"].ToString(),
+                        CardNumber = row["CardNumber"].ToString()
+                    });
+                }
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+            }
+
+            return tokens;
+        }
+
+        public bool AddTokenToUser(int userId, int tokenId, int tokenTypeId)
+        {
+            try
+            {
+                return PaxtonNet2OemClient.AddCard(tokenId, tokenTypeId, userId);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        public bool DeleteTokenFromUser(int tokenId)
+        {
+            try
+            {
+                return PaxtonNet2OemClient.DeleteCard(tokenId);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex.Message);
+                return false;
+            }
+        }
+
+        private DateTime SetDateTimeForPaxtonAccount(SelvoNia.DoorAccessControl.User norletraUser)
+        {
+            var norletraUserActivationDate = DateTime.Parse("0001-01-01");
+            if (!norletraUser.ActiveAccount)
+            {
+                norletraUserActivationDate = DateTime.Now.AddDays(-1);
+            }
+            return norletraUserActivationDate;
+        }
+
+        // Norletra Users passed in have a mix of active and disabled accounts.
+        // Disabled accounts are suspended using an expiry date in the past.
+
+        public List<string> ImportNorletraUsersIntoDoorProviderDatabase(string sqlConnectionString, List<SelvoNia.DoorAccessControl.User> norletraUsers, int departmentId, int accessLevel)
+        {
+            // Log of output - there being no trigger to abort the upload with any of these items
+            List<string> returnOut = new List<string>();
+
+            int intUsersAdded = 0;
+            int intUsersUpdated = 0;
+            int intUsersRemovedDueToSyncError = 0;
+            int intUsersAddedToNorleTraDAssociationTable = 0;
+
+            if (norletraUsers.Count <= 0)
+            {
+                returnOut.Add("Cannot proceed with importing norletra users into door provider database as no norletra records were passed in");
+                return returnOut;
+            }
+
+            // get Door controller listing for user count
+            List<SelvoNia.DoorAccessControl.User> doorProviderUsers = GetUsers(true);
+
+            if (doorProviderUsers.Count <= 0)
+            {
+                returnOut.Add("Cannot proceed with importing norletra users into door provider database as we didn't get any accounts back from the door provider database");
+                return returnOut;
+            }
+
+            // Checking based on whether user record has previously been added - but no longer there - which can only be a deletion from the door provider if user record still has associated 'Id' record.
+            try
+            {
+                // copy over each account
+                foreach (SelvoNia.DoorAccessControl.User norletraUser in norletraUsers)
+                {
+                    var userExpiryDate = SetDateTimeForPaxtonAccount(norletraUser);
+
+                    // check to see if the door provider already has a user with that id - if so update the user
+                    if (doorProviderUsers.Exists(doorSolutionUser => doorSolutionUser.Id == norletraUser.Id))
+                    {
+                        if (!UpdateUserInDoorAccessDatabase(norletraUser.Id, norletraUser, userExpiryDate))
+                        {
+                            returnOut.Add("Issue updating Paxton user (" + norletraUser.Id + ") details for " + norletraUser.FirstName + " " + norletraUser.Surname);
+                        }
+                        else
+                        {
+                            intUsersUpdated++;
+                        }
+                    }
+                    else
+                    {
+                        if (!norletraUser.ActiveAccount)
+                        {
+                            // don't add user where the account is disabled - no point as they would be disabled anyway.
+                            continue;
+                        }
+
+                        // check for if DoorAccessControl Id already assigned on norletra 
+                        if (norletraUser.Id > 0)
+                        {
+                            returnOut.Add(norletraUser.Id + ", " + norletraUser.FirstName + " " + norletraUser.Surname + " has previously been added to door provider database but is no longer there. " +
+                                "Check via Troubleshooter to confirm user has been deleted manually from the door provider database");
+
+                            continue;
+                        }
+
+                        // Otherwise add as new user if we want them to have an account.
+                        int doorSolutionUserId = CreateUserInDoorAccessDatabase(norletraUser, departmentId, accessLevel);
+
+                        // if return id is -101 then error - otherwise go ahead with adding to NorleTra database
+                        if (doorSolutionUserId <= 0)
+                        {
+                            returnOut.Add("Failed when trying to add user " + norletraUser.FirstName + " " + norletraUser.Surname + " to Paxton database");
+                            continue;
+                        }
+                        else
+                        {
+                            intUsersAdded++;
+                        }
+
+                        // successfully added to Paxton database
+                        // now update norletra with association 
+
+                        // Always ensure that the attempted synced association is saved to the database on NorleTra so as when we seek to add an association for the user again we don't duplicate user records / associations if the update didn't work
+                        if (SaveNorletraUserToDoorAccessControlUserTable(doorSolutionUserId, norletraUser.NorletraUserId, this.PaxtonSystemName, SelvoNia.DoorAccessControl.NorletraUserType.User, sqlConnectionString))
+                        {
+                            intUsersAddedToNorleTraDAssociationTable++;
+                        }
+                        else
+                        {
+                            returnOut.Add("Failed to update Norletra DoorAccessControlUser table with Door Solution User Id: " + norletraUser.Id + " (" + norletraUser.FirstName + " " + norletraUser.Surname + ")");
+
+                            // if SQL add error then remove account from door access control database - to keep database integrity with NorleTra 
+                            // Otherwise we'll have a Door Access Control record which doesn't have an Norletra-side 'association' and will therefore try and add it again next time
+                            // then the import operation will fail on duplicate entry as it had added to the Door Access database but not the NorleTra SQL one.
+                            if (DeleteUserFromDoorAccessDatabase(doorSolutionUserId))
+                            {
+                                intUsersRemovedDueToSyncError++;
+                            }
+                            else
+                                returnOut.Add("Failed to remove newly added user from Door Provider database");
+                        }
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                returnOut.Add("Norletra Users To Door Provider DB Sync Error: " + ex.Message);
+            }
+
+            returnOut.Add(string.Format("Users added: {0}, Users updated: {1}, ", intUsersAdded, intUsersUpdated) +
+                    string.Format("Users removed due to sync error: {0}, Added to NorleTra Association table: {1}", intUsersRemovedDueToSyncError, intUsersAddedToNorleTraDAssociationTable));
+
+            return returnOut;
+        }
+
+        public bool SaveNorletraUserToDoorAccessControlUserTable(int DoorSolutionUserId, string NorletraUserGuid, string DoorType, SelvoNia.DoorAccessControl.NorletraUserType UserType, string NorletraDBConnectionString)
+        {
+            SqlConnection _conn = new SqlConnection(NorletraDBConnectionString);
+            SqlCommand _command = new SqlCommand()
+            {
+                CommandType = CommandType.Text,
+            };
+
+            _command.CommandText =
+                "SET TRANSACTION ISOLATION LEVEL SERIALIZABLE; BEGIN TRANSACTION; " +
+                "UPDATE DoorAccessUserAssociation set DoorAccessId = @DoorAccessId where UserId=@UserId " +
+                "IF @@ROWCOUNT = 0 BEGIN INSERT DoorAccessUserAssociation (ID, DoorAccessId, UserId, DoorType, UserType, StartDate) values " +
+                "(@Id, @DoorAccessId, @UserId, @DoorType, @UserType, '19000101') " +
+                "END COMMIT TRANSACTION ";
+            _command.Parameters.AddWithValue("@Id", Guid.NewGuid().ToString());
+            _command.Parameters.AddWithValue("@DoorAccessId", DoorSolutionUserId);
+            _command.Parameters.AddWithValue("@UserId", (object)NorletraUserGuid ?? "");
+            _command.Parameters.AddWithValue("@DoorType", (object)DoorType ?? "");
+            _command.Parameters.AddWithValue("@UserType", ((char)UserType).ToString());
+            _command.Connection = _conn;
+
+            try
+            {
+                _conn.Open();
+                _command.ExecuteNonQuery();
+                _conn.Close();
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine("SQL Error: " + ex.Message);
+                return false;
+            }
+            return true;
+        }
+
+        // Description of the integration
+        public SelvoNia.DoorAccessControl.InstanceInfo DoorAccessDescription()
+        {
+            return new SelvoNia.DoorAccessControl.InstanceInfo() { Name = "Paxton Net2", Description = "Paxton Door Access Control Integration" };
+        }
+
+        // Adds events to the paxton log
+        public bool AddPaxtonEventLog(EventViewEnums.Net2EventTypes eventType, EventViewEnums.Net2EventSubTypes subEventType,
+            int DoorId = 0, short ReaderInOut = 0, string doorSolutionUserId="", int cardNo=0, string eventDescription="")
+        {
+            string NorletraEvent = " (via NorleTra)";
+            try
+            {
+                bool success = PaxtonNet2OemClient.AddEventRecord(eventType, subEventType, DoorId, ReaderInOut, doorSolutionUserId, cardNo, eventDescription + NorletraEvent, 0, 0, 0, 0);
+
+                if (!success)
+                {
+                    System.Diagnostics.Debug.WriteLine("Event Added: " + success.ToString());
+                    PaxtonNet2OemClient.AddEventRecord(EventViewEnums.Net2EventTypes.AutoExit_577, EventViewEnums.Net2EventSubTypes.NotApplicable_0, 0, 0, null, 0, "General CatchAll Error: " + eventDescription + NorletraEvent, 0, 0, 0, 0);
+                    System.Diagnostics.Debug.WriteLine("General CatchAll Error: " + eventDescription + NorletraEvent);
+                }
+                return success;
+            }
+            catch (Exception)
+            {
+                System.Diagnostics.Debug.WriteLine("Event Added: false");
+                return false;
+            }
+        }
+
+        private SelvoNia.DoorAccessControl.EventEntry ConvertEventViewToEventEntry(IEventView eventView)
+        {
+            SelvoNia.DoorAccessControl.EventEntry eventEntry = new SelvoNia.DoorAccessControl.EventEntry();
+            try
+            {
+                eventEntry.UserId = eventView.UserId;
+            }
+            catch (Exception)
+            {
+                eventEntry.UserId = null;
+            }
+            
+            eventEntry.EventDateTime = eventView.EventDateTime;
+            eventEntry.Username = eventView.Username;
+            eventEntry.EventId = eventView.EventId;
+            eventEntry.EventType = eventView.EventType;
+            eventEntry.EventDescription = eventView.EventDescription;
+            eventEntry.EventSubDescription = eventView.EventSubDescription;
+            try
+            {
+                eventEntry.Details = eventView.Details;
+            }
+            catch (Exception)
+            {
+                eventEntry.Details = "";
+            }
+            return eventEntry;
+        }
+
+        private SelvoNia.DoorAccessControl.EventEntry ConvertEventRowToEventEntry(EventsSet.EventRow eventRow)
+        {
+            SelvoNia.DoorAccessControl.EventEntry eventEntry = new SelvoNia.DoorAccessControl.EventEntry();
+            try
+            {
+                eventEntry.UserId = eventRow.UserID;
+            }
+            catch (Exception)
+            {
+                eventEntry.UserId = null;
+            }            
+            eventEntry.EventDateTime = eventRow.EventDateTime;
+            eventEntry.Username = eventRow.UserName;
+            eventEntry.EventId = eventRow.EventID;
+            eventEntry.EventType = eventRow.EventType;
+            eventEntry.EventDescription = eventRow.EventDescription;
+            eventEntry.EventSubDescription = eventRow.EventSubDescription;
+            if (!eventRow.IsAddressNull())
+            {
+                eventEntry.DoorAddressId = eventRow.Address.ToString();
+            }
+            if (!eventRow.IsSubAddrNull())
+            {
+                eventEntry.DoorSubAddressId = eventRow.SubAddr.ToString();
+            }
+            eventEntry.Details = "";
+            if (!eventRow.IsDetailsNull())
+            {
+                eventEntry.Details = eventRow.Details;
+            }            
+
+            return eventEntry;
+        }
+
+        // Get Event logs from Door Controller 
+        public List<SelvoNia.DoorAccessControl.EventEntry> GetEventLogs(DateTime startDateTime, DateTime endDateTime, bool orderEventsByNewestFirst)
+        {
+            IEvents iEvents = PaxtonNet2OemClient.ViewEvents(10000, startDateTime, endDateTime,"","",true, true, true, true, true,"","","","","",0);
+            List<SelvoNia.DoorAccessControl.EventEntry> eventEntries = new List<SelvoNia.DoorAccessControl.EventEntry>();
+            foreach (EventsSet.EventRow row in iEvents.EventsDataSource.Event)
+            {
+                SelvoNia.DoorAccessControl.EventEntry eventEntry = new SelvoNia.DoorAccessControl.EventEntry();
+                eventEntry = ConvertEventRowToEventEntry(row);
+                eventEntries.Add(eventEntry);
+            }
+
+            // As the Paxton controller does not always sort the order by which events come back from the Controller
+            // we're having having this affect the last event date/time screen which wasn't always updating correctly as the latest record may not be the first one returned in the row collection.
+            // so can't guarantee that the last returned row is the most recent event - can only speculate from sample of tests.
+            if (orderEventsByNewestFirst)
+            {
+                eventEntries.Sort((y, x) => x.EventDateTime.CompareTo(y.EventDateTime));
+            }
+            else
+            {
+                eventEntries.Sort((x, y) => x.EventDateTime.CompareTo(y.EventDateTime));
+            }
+            return eventEntries;
+        }
+
+        // Door Scan Events
+        public List<SelvoNia.DoorAccessControl.EventEntry> GetDoorScanEvents(DateTime startDate, DateTime endDate, bool orderEventsByNewestFirst)
+        {
+            // get event entries from Door Controller with events
+            List<SelvoNia.DoorAccessControl.EventEntry> eventEntries = new List<SelvoNia.DoorAccessControl.EventEntry>();
+            eventEntries = GetEventLogs(startDate, endDate, orderEventsByNewestFirst);
+
+            List<SelvoNia.DoorAccessControl.EventEntry> eventEntryConfirmedDoorOpens = new List<SelvoNia.DoorAccessControl.EventEntry>();
+
+            for (int i = 0; i <= eventEntries.Count-1; i++)
+            {
+                if (CheckEventToConfirmValidDoorOpenedEvent(eventEntries[i]))
+                {
+                    eventEntryConfirmedDoorOpens.Add(eventEntries[i]);
+                }
+            }
+
+            return eventEntryConfirmedDoorOpens;
+        }
+
+        private bool CheckEventToConfirmValidDoorOpenedEvent(SelvoNia.DoorAccessControl.EventEntry eventEntry)
+        {
+            if (eventEntry.UserId <= 0)
+            {
+                return false;
+            }
+            // else check
+            try
+            {
+                switch ((EventViewEnums.Net2EventTypes)eventEntry.EventType)
+                {
+                    case (EventViewEnums.Net2EventTypes.PermissionGranted_15):
+                    case (EventViewEnums.Net2EventTypes.InviteToTurnstile_110):
+                    case (EventViewEnums.Net2EventTypes.AccessForced_30):
+                    case (EventViewEnums.Net2EventTypes.AutoOpen_22):
+                    case (EventViewEnums.Net2EventTypes.AutoExit_20):
+                    case (EventViewEnums.Net2EventTypes.DoorOpenedWithREX_27):
+                    case (EventViewEnums.Net2EventTypes.TraceRelease_26):
+                    case (EventViewEnums.Net2EventTypes.ManualDoorRelease_13):
+                    case (EventViewEnums.Net2EventTypes.AccessGrantViaExtendedOpening_21):
+                        break;
+
+                    default:
+                        return false;
+                }
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+
+            return true;
+        }
+
+        // Visitors
+        // Requests for all users where Department equals a specific department name
+        public List<SelvoNia.DoorAccessControl.User> GetVisitorAccounts()
+        {
+            List<SelvoNia.DoorAccessControl.User> users = GetUsers(true);
+            
+            List<SelvoNia.DoorAccessControl.User> visitorAccounts = users.FindAll(item => item.Department.ToLower() == "norletra visitor accounts").OrderBy(x => x.Surname).ToList();
+
+            return visitorAccounts;
+        }
+
+        public bool EnableVisitorAccount(string DoorUserId, DateTime ExpiryDateTime)
+        {
+            int intUserId;
+            var parsedResult = int.TryParse(DoorUserId, out intUserId);
+            if (parsedResult)
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + DoorUserId).UsersList();
+                IUserView user = users[intUserId];
+                bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
+                    true, "", ExpiryDateTime, null);
+                return result;
+            }
+            else
+            {
+                return false;
+            }
+        }
+
+        public bool DisableVisitorAccount(string DoorUserId)
+        {
+            int intUserId;
+            var parsedResult = int.TryParse(DoorUserId, out intUserId);
+            if (parsedResult)
+            {
+                Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + DoorUserId).UsersList();
+                IUserView user = users[intUserId];
+                DateTime DisableDateTime = DateTime.Now.AddHours(-24);
+                bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
+                    user.FirstName, user.MiddleName, user.Surname, "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
+                    true, "", DisableDateTime, null);
+                return result;
+            }
+            else
+            {
+                return false;
+            }
+        }
+
+        public List<SelvoNia.DoorAccessControl.AccessLevel> GetAccessLevels()
+        {
+            List<SelvoNia.DoorAccessControl.AccessLevel> accessLevels = new List<SelvoNia.DoorAccessControl.AccessLevel>();
+            IAccessLevels accessLevelsGetter = PaxtonNet2OemClient.ViewAccessLevels();
+            foreach (KeyValuePair<int, string> accessLevel in accessLevelsGetter.AccessLevelsDictionary())
+            {
+                accessLevels.Add(new SelvoNia.DoorAccessControl.AccessLevel() { ID = accessLevel.Key, Name = accessLevel.Value });
+            }
+
+            return accessLevels;
+        }
+
+        public bool CreateDepartment(string Description)
+        {
+            return PaxtonNet2OemClient.AddDepartment(Description);
+        }
+
+        public List<SelvoNia.DoorAccessControl.Department> GetDepartments()
+        {
+            List<SelvoNia.DoorAccessControl.Department> accessLevels = new List<SelvoNia.DoorAccessControl.Department>();
+            IDepartments accessLevelsGetter = PaxtonNet2OemClient.ViewDepartments();
+            foreach (KeyValuePair<int, string> accessLevel in accessLevelsGetter.DepartmentsDictionary())
+            {
+                accessLevels.Add(new SelvoNia.DoorAccessControl.Department() { ID = accessLevel.Key, Name = accessLevel.Value });
+            }
+
+            return accessLevels;
+        }
+
+        // Check for installation of Redistributable 
+        public static bool CheckForRedistOEMInstallation()
+        {
+            bool isInstalled = true;
+
+            Dictionary<string, string> GACDLLRedistributables = new Dictionary<string, string>();
+
+            GACDLLRedistributables.Add(@"C:\Windows\Microsoft.NET\assembly\GAC_MSIL\Paxton.Cryptography", "Paxton.Cryptography.dll");
+            GACDLLRedistributables.Add(@"C:\Windows\Microsoft.NET\assembly\GAC_MSIL\Paxton.Net2.OEMClientLibrary", "Paxton.Net2.OEMClientLibrary.dll");
+            GACDLLRedistributables.Add(@"C:\Windows\Microsoft.NET\assembly\GAC_MSIL\Paxton.Net2.Utils", "Paxton.Net2.Utils.dll");
+            GACDLLRedistributables.Add(@"C:\Windows\Microsoft.NET\assembly\GAC_MSIL\Paxton.Remoting.Channel", "Paxton.Remoting.Channel.dll");
+            GACDLLRedistributables.Add(@"C:\Windows\Microsoft.NET\assembly\GAC_MSIL\Paxton.Remoting.RemotingLayerInterfaces", "Paxton.Remoting.RemotingLayerInterfaces.dll");
+
+            foreach (KeyValuePair<string, string> entry in GACDLLRedistributables)
+            {
+                if (!System.IO.Directory.Exists(entry.Key))
+                {
+                    isInstalled = false;
+                }
+                else
+                {
+                    // Get the dll files in the directory and its subdirectories.
+                    string[] subDirs = System.IO.Directory.GetFiles(entry.Key, "*.dll", System.IO.SearchOption.AllDirectories);
+
+                    bool result = Array.Exists(subDirs, s => s.ToLower().Contains(entry.Value.ToLower()));
+
+                    if (!result)
+                    {
+                        isInstalled = false;
+                    }
+                }
+            }
+            return isInstalled;
+        }
+
+        public int ConvertScancodeToToken(string scancode)
+        {
+            int tokenId = 0;
+            try
+            {
+                string tokenString = Convert.ToInt64(scancode, 16).ToString();
+                if (tokenString.Length > 8)
+                {
+                    tokenString = tokenString.Substring(tokenString.Length - 8);
+                }
+                int.TryParse(tokenString, out tokenId);
+            }
+            catch (Exception)
+            {
+                return tokenId;
+            }
+            return tokenId;
+        }
+
+        public bool UpdateCard(int userId, string tokenId, bool isCardLost)
+        {
+            DataRow[] cards;
+            try
+            {
+                cards = PaxtonNet2OemClient.ViewCardsSet(userId).CardsDataSource.Tables[0].Select("CardNo = " + tokenId.ToString());
+                if (cards.Count() <= 0)
+                {
+                    return false;
+                }
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+
+            try
+            {
+                CardsSet.CardRow cardRecord = (CardsSet.CardRow)cards[0];
+                cardRecord.LostCard = isCardLost;
+                return PaxtonNet2OemClient.UpdateCard(cardRecord);
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+    }
+}
