@@ -2,14 +2,12 @@ using System.Collections.Generic;
 
 using System.Net;
 using SelvoNia;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using Microsoft.Win32;
 using System.DirectoryServices;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Converters;
-using static SelvoNia.SelvoNia;
 using System.Net.Http;
-using InventryBusinessObjects;
 using System.Net.Http.Headers;
 using static GallaLia.ActiveDirectory;
 using System.DirectoryServices.AccountManagement;

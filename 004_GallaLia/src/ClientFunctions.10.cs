@@ -4,7 +4,7 @@ using System.Globalization;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using Newtonsoft.Json;
 
 namespace GallaLia
@@ -16,7 +16,7 @@ namespace GallaLia
     ///     database
     ///     It handles builds the connection strings, families all the responses from the service
     /// </summary>
-    public static partial class ClientFunctions
+    public sealed partial class ClientFunctions
     {
 
         ///<summary>

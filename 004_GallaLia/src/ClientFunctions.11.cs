@@ -2,7 +2,7 @@ using System;
 using System.Net;
 using System.IO;
 using Newtonsoft.Json;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using System.Collections.Generic;
 using System.Security.Cryptography.X509Certificates;
 using System.Net.Security;

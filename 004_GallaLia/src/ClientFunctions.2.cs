@@ -7,7 +7,7 @@ using System.IO;
 using System.Net;
 using System.Security.Cryptography.X509Certificates;
 using System.Net.Sockets;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using System.Net.Http;
 using System.Threading.Tasks;
 using System.Net.Http.Headers;

@@ -5,7 +5,7 @@ using System.Net;
 using Newtonsoft.Json;
 using System.Net.Security;
 using SelvoNia;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 
 namespace GallaLia
 {

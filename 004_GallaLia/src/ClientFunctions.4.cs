@@ -5,7 +5,7 @@ using System.Net;
 using System.IO;
 using System.Web;
 using Newtonsoft.Json;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using System.Net.Http;
 using System.Threading.Tasks;
 using System.Collections.Concurrent;

@@ -7,7 +7,7 @@ using System;
 using System.Linq;
 using System.Net.Security;
 using System.Globalization;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 
 namespace GallaLia
 {

@@ -5,7 +5,7 @@ using System.Globalization;
 using System.IO;
 using System.Net;
 using Newtonsoft.Json;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using System.Net.Security;
 
 namespace GallaLia

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Net;
 using System.IO;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using Newtonsoft.Json;
 using System.Net.Security;
 using System.Security.Cryptography.X509Certificates;
@@ -10,8 +10,16 @@ using System.Globalization;
 using System.Threading.Tasks;
 namespace GallaLia
 {
-    public sealed class ClientFunctions
+    public sealed partial class ClientFunctions
     {
+        /// <summary>
+        /// Certificate check for the calls that set their own: accepts every server certificate.
+        /// </summary>
+        public static bool AcceptAllCertifications(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors)
+        {
+            return true;
+        }
+
         public static string GetCurrentDatabaseName(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequestNoAuth(networkInfo, "GET", "GetCurrentDatabaseName", true);

@@ -1,5 +1,5 @@
 using SelvoNia;
-using SelvoNia.Structures;
+using static SelvoNia.Structures;
 using System;
 using System.Collections.Generic;
 using System.Net;
