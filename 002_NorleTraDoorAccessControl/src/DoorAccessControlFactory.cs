@@ -23,7 +23,7 @@ namespace NorleTra.DoorAccessControl
         {
             switch (_type)
             {
-                case DoorControlType.PaxtonNet2:
+                case DoorControlType.Paxton_Net2:
                     return new PaxtonNet2Instance();
             }
             throw new ArgumentException("Invalid Door Control Type", "Type");

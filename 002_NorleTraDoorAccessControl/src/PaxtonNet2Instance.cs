@@ -675,7 +675,7 @@ namespace NorleTra.DoorAccessControl
                         // now update norletra with association 
 
                         // Always ensure that the attempted synced association is saved to the database on NorleTra so as when we seek to add an association for the user again we don't duplicate user records / associations if the update didn't work
-                        if (SaveNorletraUserToDoorAccessControlUserTable(doorSolutionUserId, norletraUser.NorletraUserId, this.PaxtonSystemName, SelvoNia.DoorAccessControl.NorletraUserType.User, sqlConnectionString))
+                        if (SaveNorletraUserToDoorAccessControlUserTable(doorSolutionUserId, norletraUser.NorletraUserId, this.PaxtonSystemName, SelvoNia.DoorAccessControl.NorletraUserType.StaffMember, sqlConnectionString))
                         {
                             intUsersAddedToNorleTraDAssociationTable++;
                         }
@@ -883,7 +883,7 @@ namespace NorleTra.DoorAccessControl
 
         private bool CheckEventToConfirmValidDoorOpenedEvent(SelvoNia.DoorAccessControl.EventEntry eventEntry)
         {
-            if (eventEntry.UserId <= 0)
+            if ((eventEntry.UserId ?? 0) <= 0)
             {
                 return false;
             }
