@@ -8,9 +8,10 @@ Public Class Company
 End Class
 
 ''' <summary>
-''' A further named value held for one company, several to a company.
+''' A further named value held for one company, several to a company, as DBSCustomField is for a person.
 ''' </summary>
 Public Class ExtendedCompany
+    Public ID As Integer
     Public CompanyID As Guid
     Public FieldName As String
     Public Value As String
