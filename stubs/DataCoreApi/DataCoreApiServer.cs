@@ -223,12 +223,12 @@ namespace DataCoreApi
             string noun = endpoint.Noun;
             var types = store.TypesOf(noun).ToList();
             var element = Endpoint.ElementType(type);
-            if (element != null && Endpoint.IsRecord(element)) return RecordStore.Narrow(store.Records(element), args);
+            if (element != null && Endpoint.IsRecord(element)) return RecordStore.Narrow(store.Readable(element), args);
             if (element != null)
                 return store.HasValues(noun) ? store.Values(noun).Keys.Cast<object>().ToList()
                     : types.SelectMany(t => store.Records(t).Select(r => (object)RecordStore.IdOf(r, t))).ToList();
             if (Endpoint.IsRecord(type))
-                return args.Count == 0 ? store.Records(type).FirstOrDefault() : RecordStore.Named(store.Records(type), type, args).FirstOrDefault();
+                return args.Count == 0 ? store.Readable(type).FirstOrDefault() : RecordStore.Named(store.Readable(type), type, args).FirstOrDefault();
             if (typeof(System.Collections.IDictionary).IsAssignableFrom(type))
             {
                 if (store.HasValues(noun))

@@ -30,6 +30,19 @@ namespace DataCoreApi
             return list;
         }
 
+        /// <summary>The records of a type as a read finds them: those stored as that type; else, where none are,
+        /// the ones held inside stored records (a DBSRecord in a DBSExtendedRecord's BasicDetails); else stored
+        /// records of its Basic… member's type, each wrapped in that member.</summary>
+        public List<JObject> Readable(Type type)
+        {
+            if (Records(type).Count > 0) return Records(type);
+            var inner = records.SelectMany(t => Members(t.Key).Where(m => TypeOf(m) == type)
+                .SelectMany(m => t.Value.Select(r => r[m.Name] as JObject).Where(o => o != null))).ToList();
+            if (inner.Count > 0) return inner;
+            var basic = Members(type).FirstOrDefault(m => m.Name.StartsWith("Basic") && records.ContainsKey(TypeOf(m)));
+            return basic == null ? inner : Records(TypeOf(basic)).Select(r => new JObject { [basic.Name] = r }).ToList();
+        }
+
         public Dictionary<string, JToken> Values(string noun)
         {
             if (!values.TryGetValue(noun, out var dictionary)) values[noun] = dictionary = new Dictionary<string, JToken>(StringComparer.OrdinalIgnoreCase);
@@ -69,11 +82,11 @@ namespace DataCoreApi
             var id = ids.FirstOrDefault(m => Stem(m) == "")
                 ?? ids.FirstOrDefault(m => Stem(m) != "" && name.EndsWith(Stem(m)))
                 ?? ids.FirstOrDefault(m => Stem(m) != "" && m == members[0] && name.StartsWith(Stem(m)));
-            var plain = ids.Where(m => !m.Name.EndsWith("GUID", StringComparison.OrdinalIgnoreCase)).ToList();
-            if (id == null && plain.Count == 1 && !members.Any(m => m.Name.EndsWith("Value", StringComparison.OrdinalIgnoreCase))) id = plain[0];
             if (id != null) return new List<MemberInfo> { id };
             var basic = members.FirstOrDefault(m => m.Name.StartsWith("Basic") && Endpoint.IsRecord(TypeOf(m)));
-            return basic != null && IdPath(TypeOf(basic)) is List<MemberInfo> inner ? new[] { basic }.Concat(inner).ToList() : null;
+            if (basic != null && IdPath(TypeOf(basic)) is List<MemberInfo> inner) return new[] { basic }.Concat(inner).ToList();
+            var plain = ids.Where(m => !m.Name.EndsWith("GUID", StringComparison.OrdinalIgnoreCase)).ToList();
+            return plain.Count == 1 && !members.Any(m => m.Name.EndsWith("Value", StringComparison.OrdinalIgnoreCase)) ? new List<MemberInfo> { plain[0] } : null;
         }
 
         public static string IdOf(JObject record, Type type)
@@ -121,12 +134,14 @@ namespace DataCoreApi
         public static bool Matches(JObject record, IEnumerable<string> args) =>
             IdValues(record).Any(v => args.Any(a => string.Equals(v, a, StringComparison.OrdinalIgnoreCase)));
 
-        /// <summary>The records an argument names: by their own id where any is, else by any of their ids.</summary>
+        /// <summary>The records the arguments name: by their own id where any is, else by ids that answer to every
+        /// argument, else to any.</summary>
         public static List<JObject> Named(IEnumerable<JObject> records, Type type, IList<string> args)
         {
             var list = records.ToList();
             var own = list.Where(r => args.Contains(IdOf(r, type) ?? "", StringComparer.OrdinalIgnoreCase)).ToList();
-            return own.Count > 0 ? own : list.Where(r => Matches(r, args)).ToList();
+            var all = list.Where(r => args.All(a => Matches(r, new[] { a }))).ToList();
+            return own.Count > 0 ? own : all.Count > 0 ? all : list.Where(r => Matches(r, args)).ToList();
         }
 
         /// <summary>The records narrowed to those an argument names by id, where an argument does.</summary>
