@@ -2,7 +2,8 @@
 // server on loopback. It learns every endpoint from GallaLia by reflection, keeps the records it
 // is sent in memory (seeded from seed.json beside it) and answers each call in the call's own
 // return type. Requests carrying credentials are checked against the seed's accounts or a token
-// it issued; licences are always refused.
+// it issued; directory (AD) sign-ins against the seed's directory users and groups; licences are
+// always refused.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -21,6 +22,8 @@ namespace DataCoreApi
         readonly Dictionary<string, Endpoint> endpoints = Endpoint.Learn(typeof(GallaLia.ClientFunctions).Assembly);
         readonly RecordStore store;
         readonly List<JObject> accounts = new List<JObject>();
+        readonly List<JObject> directoryUsers = new List<JObject>();
+        readonly List<string> directoryGroups = new List<string>();
         readonly Dictionary<string, string> tokens = new Dictionary<string, string>();
 
         public int Port { get; }
@@ -48,6 +51,8 @@ namespace DataCoreApi
         {
             var seed = JObject.Parse(File.ReadAllText(file));
             accounts.AddRange(seed["accounts"].Cast<JObject>());
+            directoryUsers.AddRange(seed["directoryUsers"].Cast<JObject>());
+            directoryGroups.AddRange(seed["directoryGroups"].Select(g => (string)g));
             foreach (var noun in ((JObject)seed["values"]).Properties())
                 foreach (var value in ((JObject)noun.Value).Properties())
                     store.Values(noun.Name.ToLowerInvariant())[value.Name] = value.Value;
@@ -128,15 +133,24 @@ namespace DataCoreApi
             switch (endpoint.Name)
             {
                 case "GetSecurityToken":
-                    string issued = Guid.NewGuid().ToString();
-                    tokens[issued] = string.IsNullOrEmpty(headers["Username"]) ? tokens[token] : headers["Username"];
-                    return issued;
+                    return Issue(string.IsNullOrEmpty(headers["Username"]) ? tokens[token] : headers["Username"]);
                 case "IsTokenValid":
                     return args.Count > 0 && tokens.ContainsKey(args[0]);
                 case "GetUserNameFromToken":
                     return token != null && tokens.TryGetValue(token, out var name) ? name : "";
                 case "CheckAuthentication":
                     return Account((string)parsed?["userName"], (string)parsed?["userPassword"]) != null;
+                case "PerformADSSOAuth":
+                    string group = (string)parsed["ADGroupSID"], user = (string)parsed["ADSID"];
+                    bool sameDomain = directoryGroups.Contains(group) && user?.LastIndexOf('-') > 0
+                        && user.Substring(0, user.LastIndexOf('-')) == group.Substring(0, group.LastIndexOf('-'));
+                    return sameDomain ? Issue((string)parsed["ADUsername"]) : "";
+                case "PerformADAuth":
+                    return directoryUsers.Any(u => string.Equals((string)u["ADUsername"], (string)parsed["ADUsername"], StringComparison.OrdinalIgnoreCase)
+                        && (string)u["ADPassword"] == (string)parsed["ADPassword"]) ? Issue((string)parsed["ADUsername"]) : "";
+                case "GetADUsers":
+                    return directoryUsers.Where(u => args.All(a => ((string)u["DistinguishedName"]).EndsWith(a, StringComparison.OrdinalIgnoreCase)))
+                        .Select(u => new JObject(u.Properties().Where(p => p.Name != "ADPassword"))).ToList();
             }
             if (endpoint.Name.Contains("Licen")) return Refuse(endpoint.ReturnType);
             if (parsed is JArray array && array.All(t => t is JValue))
@@ -155,6 +169,14 @@ namespace DataCoreApi
                     if (parsed != null) args.AddRange(parsed is JValue ? new[] { parsed.ToString() } : parsed.SelectTokens("..*").OfType<JValue>().Select(v => v.ToString()));
                     return Read(endpoint, args);
             }
+        }
+
+        /// <summary>A new security token for the user.</summary>
+        string Issue(string user)
+        {
+            string token = Guid.NewGuid().ToString();
+            tokens[token] = user;
+            return token;
         }
 
         static object Refuse(Type type) =>
