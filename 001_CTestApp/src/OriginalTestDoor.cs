@@ -38,7 +38,7 @@ namespace CTestApp
         /// GetNorletraUsers and the PaxtonUserIDs write inside the staff import both use this
         /// connection string.
         /// </summary>
-        const string myConnectionString = "Data Source = 192.168.24.26\\SQLExpress;Initial Catalog=NorletraV4; User id=sa; Password=<DB_PASSWORD>;";
+        static readonly string myConnectionString = System.Configuration.ConfigurationManager.ConnectionStrings["NorletraDatabase"].ConnectionString;
 
         //Hardcoded door to dBS
         //Staff Door = 2244089

@@ -7,7 +7,7 @@
  * from a SQL query bound straight to a grid. The visitor card overview turns the server's visitor
  * accounts into assignment rows for a second grid.
  */
-using Paxton.Net2.OEMClientLibrary;
+using Paxton.Net2.OemClientLibrary;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -153,7 +153,7 @@ namespace CTestApp
         /// </summary>
         private void NetworkInfoSetup()
         {
-            networkInfo.baseUrl = "https://203.0.113.26:4816/";
+            networkInfo.baseUrl = System.Configuration.ConfigurationManager.AppSettings["NorletraDataCoreApiUrl"];
             networkInfo.userName = "operator@mail.example";
             networkInfo.userPassword = "<password>";
 
@@ -194,9 +194,9 @@ namespace CTestApp
 
         private void btnOpenDoor_Click(object sender, EventArgs e)
         {
-            // Uses the three-argument OpenDoor overload. The scan box and the admin button pass
-            // only the door and the name.
-            if (paxtonNet2OperatorAccount.OpenDoor(SilverCaseDoorId, 4086, TestPersonName))
+            // Uses the three-argument OpenDoor overload for user 4086. The scan box and the admin
+            // button pass only the door and the name.
+            if (paxtonNet2OperatorAccount.OpenDoor(4086, SilverCaseDoorId, TestPersonName))
             {
                 Debug.WriteLine("Door opened");
             }
@@ -520,7 +520,7 @@ namespace CTestApp
             try
             {
                 SqlConnection thisConnection = new SqlConnection();
-                thisConnection.ConnectionString = @"Data Source = .\SQLExpress;Initial Catalog=InventryV4; User id=sa; Password=<password>;";
+                thisConnection.ConnectionString = System.Configuration.ConfigurationManager.ConnectionStrings["InventryDatabase"].ConnectionString;
                 // The using block disposes the connection when the block ends, including when the
                 // query throws.
                 using (thisConnection)
