@@ -175,7 +175,7 @@ namespace CTestApp
         /// Adds or updates Net2 users from database rows and records each new Net2 ID against the
         /// person. The whole Net2 user list is fetched once up front and searched in memory for
         /// every row, so people added during this run are not in that list. The rows come from
-        /// GetNorletraUsers, filtered by the scan ID in txtNorletraID2.
+        /// the query it is handed.
         /// </summary>
         private void ImportNorletraStaffIntoPaxtonViaPaxtonTableMethod(string query)
         {
@@ -191,7 +191,7 @@ namespace CTestApp
 
             DataTable dtUserRecords = new DataTable(); //Create datatable to hold data
 
-            dtUserRecords = GetNorletraUsers();
+            new SqlDataAdapter(query, myConnectionString).Fill(dtUserRecords);
 
             foreach (DataRow norletraUser in dtUserRecords.Rows)
             {
@@ -279,7 +279,7 @@ namespace CTestApp
                         norletraUser["FirstName"].ToString(),
                         norletraUser["MiddleName"].ToString(),
                         norletraUser["Surname"].ToString(),
-                        norletraUser["MobileNumber"].ToString(),
+                        dtUserRecords.Columns.Contains("MobileNumber") ? norletraUser["MobileNumber"].ToString() : "",
                         "",
                         "",
                         "",
@@ -776,14 +776,14 @@ namespace CTestApp
                 {
                     DataRow myRow = dtUserRecords.Rows[0];
 
-                    WriteEventLogEntry(myRow["PaxtonUserId"].ToString());
+                    WriteEventLogEntry(myRow["DoorSolutionUserId"].ToString());
 
                     // The same reader value feeds both the permission check and the event record,
                     // so both refer to one reader.
                     short readerIn = 1;
 
                     //Check if the current user has permission to open the door at this time.
-                    bool allowed = _net2Client.IsUserPermittedThroughDoor(int.Parse(myRow["PaxtonUserId"].ToString()), hardcodedDoorId, readerIn, DateTime.Now);
+                    bool allowed = _net2Client.IsUserPermittedThroughDoor(int.Parse(myRow["DoorSolutionUserId"].ToString()), hardcodedDoorId, readerIn, DateTime.Now);
                     //If allowed SIGN OUT
 
                     if (allowed == true)
@@ -793,13 +793,13 @@ namespace CTestApp
 
                         //Add event
                         //NOTES: LAST 5 FIELDS NOT BEING USED - PUT 0 THEN USED -- REG EVENTS TO DOOR 1 (INITIAL PAXTON DOOR) -- I THINK THIS IS A SUITABLE METHD TO ADD EVENTS
-                        bool eventWritten = _net2Client.AddEventRecord(EventViewEnums.Net2EventTypes.InputChanged, EventViewEnums.Net2EventSubTypes.CardIDChanged_Open, hardcodedDoorId, readerIn, myRow["PaxtonUserId"].ToString(), 0, " (via Norletra system)", 0, 0, 0, 0);
+                        bool eventWritten = _net2Client.AddEventRecord(EventViewEnums.Net2EventTypes.InputChanged, EventViewEnums.Net2EventSubTypes.CardIDChanged_Open, hardcodedDoorId, readerIn, myRow["DoorSolutionUserId"].ToString(), 0, " (via Norletra system)", 0, 0, 0, 0);
                         WriteEventLogEntry("Event Written= " + eventWritten.ToString());
                     }
                     else
                     {
                         WriteEventLogEntry("Not allowed to open door at this time");
-                        bool eventWritten = _net2Client.AddEventRecord(EventViewEnums.Net2EventTypes.UnAuthorisedAccess, EventViewEnums.Net2EventSubTypes.NotAvailable, hardcodedDoorId, readerIn, myRow["PaxtonUserId"].ToString(), 0, " (via Norletra system)", 0, 0, 0, 0);
+                        bool eventWritten = _net2Client.AddEventRecord(EventViewEnums.Net2EventTypes.UnAuthorisedAccess, EventViewEnums.Net2EventSubTypes.NotAvailable, hardcodedDoorId, readerIn, myRow["DoorSolutionUserId"].ToString(), 0, " (via Norletra system)", 0, 0, 0, 0);
                         WriteEventLogEntry("Event Written= " + eventWritten.ToString());
                     }
                 }

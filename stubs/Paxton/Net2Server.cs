@@ -78,13 +78,13 @@ namespace Paxton.Net2.OemClientLibrary
             lock (clients) return new List<OemClient>(clients);
         }
 
-        /// <summary>Hands an event on to every client that monitors its door, each on a thread of its
-        /// own, as a server's event arrives.</summary>
+        /// <summary>Hands an event on to every client that monitors its door. Each client is told on an event
+        /// thread of its own, one event after another, as a server's events arrive.</summary>
         internal static void Publish(int address, IEventView view, bool statusChange)
         {
             foreach (var client in Clients())
                 if (client.Monitors(address))
-                    new Thread(() => client.Raise(view, statusChange)) { IsBackground = true }.Start();
+                    client.Queue(view, statusChange);
         }
 
         /// <summary>Drops the connection between the server and every client (for tests and tries).</summary>

@@ -7,6 +7,7 @@ using System.Data;
 using System.Drawing;
 using System.Linq;
 using System.Text.RegularExpressions;
+using System.Threading;
 
 namespace Paxton.Net2.OemClientLibrary
 {
@@ -52,6 +53,7 @@ namespace Paxton.Net2.OemClientLibrary
             RegexOptions.IgnoreCase | RegexOptions.Singleline);
 
         readonly HashSet<int> monitored = new HashSet<int>();
+        System.Collections.Concurrent.BlockingCollection<(IEventView, bool)> events;
         bool reachable;
         bool authenticated;
 
@@ -371,10 +373,26 @@ namespace Paxton.Net2.OemClientLibrary
             lock (monitored) return reachable && monitored.Contains(address);
         }
 
-        internal void Raise(IEventView view, bool statusChange)
+        internal void Queue(IEventView view, bool statusChange)
         {
-            if (statusChange) Net2DoorStatusChangedEvent?.Invoke(this, view);
-            else Net2AccessEvent?.Invoke(this, view);
+            lock (monitored)
+            {
+                if (events == null)
+                {
+                    events = new System.Collections.Concurrent.BlockingCollection<(IEventView, bool)>();
+                    new Thread(RaiseEvents) { IsBackground = true, Name = "Net2 events" }.Start();
+                }
+            }
+            events.Add((view, statusChange));
+        }
+
+        void RaiseEvents()
+        {
+            foreach (var (view, statusChange) in events.GetConsumingEnumerable())
+            {
+                if (statusChange) Net2DoorStatusChangedEvent?.Invoke(this, view);
+                else Net2AccessEvent?.Invoke(this, view);
+            }
         }
 
         internal void Disconnected()

@@ -15,8 +15,8 @@ using Xunit;
 
 namespace CTestApp.Tests
 {
-    /// <summary>Runs the program's forms on a UI thread of their own, against a NorletraDataCoreAPI stand-in on a free
-    /// port that App.config's setting is pointed at. Records the Debug output and the text of each message box, which
+    /// <summary>Runs the program's forms on a UI thread of their own, against NorletraDataCoreAPI and SQL Server
+    /// stand-ins on free ports that App.config's settings are pointed at. Records the Debug output and the text of each message box, which
     /// it answers (Yes where it asks, else OK).</summary>
     public sealed class FormHarness : TraceListener
     {
@@ -25,6 +25,10 @@ namespace CTestApp.Tests
         readonly HashSet<Form> answered = new HashSet<Form>();
         Control marshal;
         volatile bool stopping;
+        DateTime lastMessageBox;
+
+        /// <summary>The SQL Server stand-in, one for the whole run: OriginalTestDoor reads its connection string once.</summary>
+        public static SqlServer.TdsServer Sql { get; } = SqlServer.TdsServer.Start(FreePort());
 
         public DataCoreApiServer Api { get; }
         public string ApiUrl { get; }
@@ -33,18 +37,15 @@ namespace CTestApp.Tests
 
         public FormHarness()
         {
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
+            int port = FreePort();
             Api = DataCoreApiServer.Start(port);
             ApiUrl = "http://127.0.0.1:" + port + "/";
 
             Configure(config =>
             {
                 config.AppSettings.Settings.Add("NorletraDataCoreApiUrl", ApiUrl);
-                config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("NorletraDatabase", "Data Source=127.0.0.1,1433;Initial Catalog=NorletraV4;User id=sa;Password=<DB_PASSWORD>;"));
-                config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("InventryDatabase", "Data Source=127.0.0.1,1433;Initial Catalog=InventryV4;User id=sa;Password=<password>;"));
+                config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("NorletraDatabase", "Data Source=127.0.0.1," + Sql.Port + ";Initial Catalog=NorletraV4;User id=sa;Password=<DB_PASSWORD>;"));
+                config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("InventryDatabase", "Data Source=127.0.0.1," + Sql.Port + ";Initial Catalog=InventryV4;User id=sa;Password=<password>;"));
             });
 
             Trace.Listeners.Add(this);
@@ -62,6 +63,15 @@ namespace CTestApp.Tests
             ready.Wait();
             answerer = new Thread(AnswerMessageBoxes) { IsBackground = true };
             answerer.Start();
+        }
+
+        static int FreePort()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            return port;
         }
 
         /// <summary>Changes the test host's configuration file, which the program's code reads as its App.config,
@@ -89,13 +99,32 @@ namespace CTestApp.Tests
         public T Field<T>(Form form, string name) =>
             Run(() => (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
 
-        public void Click(Form form, string button) => Run(() => Field<Button>(form, button).PerformClick());
+        /// <summary>Clicks the button once no message box is open or has been for a moment: an open one (a door
+        /// event's, shown from the door server's thread) keeps the form from taking clicks.</summary>
+        public void Click(Form form, string button)
+        {
+            Settle(form);
+            Run(() => Field<Button>(form, button).PerformClick());
+        }
+
+        /// <summary>Waits until no message box has been open for a moment. Mono disables every form while any message
+        /// box is open, whatever its thread, and two that overlap on different threads can leave a form disabled for
+        /// good; Windows disables only the box's own thread's windows, so the form is enabled again here.</summary>
+        public void Settle(Form form)
+        {
+            for (var until = DateTime.Now.AddSeconds(5); DateTime.Now < until && (DateTime.Now - lastMessageBox).TotalMilliseconds < 400;)
+                Thread.Sleep(20);
+            Run(() => form.Enabled = true);
+        }
 
         public void Type(Form form, string textBox, string text) => Run(() => Field<TextBox>(form, textBox).Text = text);
 
         /// <summary>Calls a private handler of the form, as the designer wires it (keys, for instance).</summary>
-        public void Handle(Form form, string handler, params object[] args) =>
+        public void Handle(Form form, string handler, params object[] args)
+        {
+            Settle(form);
             Run(() => form.GetType().GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args));
+        }
 
         public string Text(Form form, string control) => Run(() => Field<Control>(form, control).Text);
 
@@ -126,7 +155,9 @@ namespace CTestApp.Tests
             {
                 try
                 {
-                    foreach (var box in Application.OpenForms.Cast<Form>().Where(f => f.GetType() == text.DeclaringType && f.IsHandleCreated && !answered.Contains(f)).ToList())
+                    var boxes = Application.OpenForms.Cast<Form>().Where(f => f.GetType() == text.DeclaringType).ToList();
+                    if (boxes.Count > 0) lastMessageBox = DateTime.Now;
+                    foreach (var box in boxes.Where(f => f.IsHandleCreated && !answered.Contains(f)))
                     {
                         answered.Add(box);
                         lock (Messages) Messages.Add((string)text.GetValue(box));
@@ -134,8 +165,8 @@ namespace CTestApp.Tests
                         box.BeginInvoke(new Action(() => box.DialogResult = answer));
                     }
                 }
-                catch (InvalidOperationException) { }
-                Thread.Sleep(50);
+                catch (Exception) { }
+                Thread.Sleep(10);
             }
         }
 

@@ -26,6 +26,10 @@ namespace CTestApp.Tests
             Harness.Type(Form, "txtUsername", user);
             Harness.Type(Form, "txtPassword", password);
             Harness.Click(Form, "btnSignIntoPaxtonAsOperator");
+            // The form shows message boxes from the door server's event thread. Mono runs Windows Forms on one
+            // thread and hangs now and then when a second one shows windows, so the form's own client stops
+            // watching the staff door; its event handlers are called on the UI thread with real events instead.
+            Harness.Field<OemClient>(Form, "_net2Client")?.StopMonitoringAcu(2244089);
         }
 
         public void Dispose()
@@ -112,13 +116,27 @@ namespace CTestApp.Tests
         [Fact]
         public void AnAccessEventOnTheStaffDoorIsShownAndOpensIt()
         {
+            var watcher = new OemClient("doorserver.example", 8025);
+            watcher.AuthenticateUser(2, "<password>");
+            watcher.MonitorAcu(2244089);
+            IEventView access = null, status = null;
+            watcher.Net2AccessEvent += (sender, e) => access = access ?? e;
+            watcher.Net2DoorStatusChangedEvent += (sender, e) => status = status ?? e;
+            var client = harness.Field<OemClient>(form, "_net2Client");
+            var handlers = typeof(OemClient).GetField("Net2AccessEvent", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            Assert.Contains(((Delegate)handlers.GetValue(client)).GetInvocationList(), h => h.Method.Name == "OemClient_Net2AccessEvent");
+
             harness.Type(form, "txtDoorNumber", "2244089");
             harness.Click(form, "btnOpenDoor");
+            Assert.True(harness.WaitFor(() => access != null && status != null));
+            harness.Handle(form, "OemClient_Net2AccessEvent", client, access);
+            harness.Handle(form, "OemClient_Net2DoorStatusChangedEvent", client, status);
 
-            Assert.True(harness.WaitFor(() => harness.Messages.Contains("Door 2244089 Opened")));
             Assert.Contains(harness.Messages, m => m.StartsWith("NET2ACCESSEVENT") && m.Contains("UserID: 4023") && m.Contains("Username: Sam Tester"));
             Assert.Contains("Will open door as a valid user was detected: 4023 Sam Tester", harness.Messages);
+            Assert.Contains("Door 2244089 Opened", harness.Messages);
             Assert.Contains("DOOR STATUS CHANGED: , 0", harness.Messages);
+            watcher.StopMonitoringAcu(2244089);
         }
 
         [Fact]
@@ -153,6 +171,52 @@ namespace CTestApp.Tests
             var client = harness.Field<OemClient>(form, "_net2Client");
             var visitor = client.ViewUserRecords("UserId = " + id).UsersList()[id];
             Assert.Equal("Pat Example 2 NorleTra Visitor Accounts", visitor.DisplayName + " " + visitor.AccessLevelId + " " + visitor.Department);
+            Assert.True(client.PurgeUser(id));
+        }
+
+        [Fact]
+        public void ScannedIdsAreLookedUpAndOpenTheStaffDoorWhenPermitted()
+        {
+            // The designer leaves the scan box disabled, so its wired key handler is called as Enter would.
+            string[] Scan(string id)
+            {
+                harness.Click(form, "btnClear");
+                harness.Type(form, "txtNorletraID2", id);
+                harness.Handle(form, "txtPaxtonGuidSignIn_KeyPress", null, new System.Windows.Forms.KeyPressEventArgs('\r'));
+                return Log();
+            }
+
+            Assert.Equal(new[] { "4023", "Door opened", "Event Written= True" }, Scan("base111122"));
+            Assert.Equal(new[] { "5120", "Not allowed to open door at this time", "Event Written= True" }, Scan("base111144"));
+            Assert.Equal(new[] { "No rows found.", "Either no records returned from Norletra Database (or more than 1), therefore can't validate this card" }, Scan("unknown"));
+
+            harness.Type(form, "txtNorletraID2", "unknown");
+            Assert.Equal(new[] { "No rows found." }, Click("btnTest"));
+        }
+
+        [Fact]
+        public void NorletraStaffAreImportedAndNewOnesMapped()
+        {
+            harness.Run(() => harness.Field<LookUpEdit>(form, "lookUpEditAccessLevels").SelectedIndex = 1);
+            harness.Run(() => harness.Field<LookUpEdit>(form, "lookUpEditDepartments").SelectedIndex = 0);
+
+            var log = Click("btnImportNorletraStaff");
+            Assert.Equal("Sam Tester already exists", log[0]);
+            Assert.Equal("Pat Newcomer does not exist so now adding to Paxton", log[1]);
+            int id = int.Parse(log[2].Substring("Paxton ID=".Length).Split(' ')[0]);
+            Assert.Equal("Paxton ID=" + id + " --- Pat Newcomer  added successfully", log[2]);
+            Assert.Equal(new[] { "Inserted Pat Newcomer into PaxtonUserIds table" }, log.Skip(3));
+
+            var client = harness.Field<OemClient>(form, "_net2Client");
+            var pat = client.ViewUserRecords("UserId = " + id).UsersList()[id];
+            Assert.Equal("Pat Lee Newcomer 1 1", pat.FirstName + " " + pat.MiddleName + " " + pat.Surname + " " + pat.AccessLevelId + " " + pat.DepartmentId);
+            using (var connection = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1," + FormHarness.Sql.Port + ";Initial Catalog=NorletraV4;User id=sa;Password=x;"))
+            {
+                connection.Open();
+                var command = new System.Data.SqlClient.SqlCommand("select PaxtonUserId from PaxtonUserIDs where NorletraUserId = @id", connection);
+                command.Parameters.AddWithValue("@id", "6f1e2d3c-0002-4a5b-8c9d-000000000002");
+                Assert.Equal(id.ToString(), command.ExecuteScalar());
+            }
             Assert.True(client.PurgeUser(id));
         }
 

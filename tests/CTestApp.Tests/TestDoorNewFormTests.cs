@@ -66,6 +66,7 @@ namespace CTestApp.Tests
 
             Assert.Equal(new[] { "Door opened" }, Click("btnOpenDoor"));
             Assert.True(harness.WaitFor(() => harness.Field<TextBox>(form, "txtEventLog").Text.EndsWith(Environment.NewLine)));
+            Assert.True(harness.WaitFor(() => harness.DebugSince(0).Any(l => l.StartsWith("ONDOOREVENT--- AcuStatus: 0, Event Type: 15, Card No: 0, User ID: 4086"))));
             string log = harness.Text(form, "txtEventLog");
             Assert.StartsWith("ONDOOREVENT--- Event: ", log);
             Assert.Contains(", User ID: 4086, Username: Jo Bloggs, Door Address: 4704259, Sub Address: 0, Event Type: 15, Event Desc: PermissionGranted", log);
@@ -155,6 +156,16 @@ namespace CTestApp.Tests
             var network = new NetworkInfo { baseUrl = harness.ApiUrl, userName = "operator@mail.example", userPassword = "<password>" };
             Assert.Equal("doorserver.example", ClientFunctions.GetSetting(network, "<DAC_PaxtonNet2RemoteHost>")["<DAC_PaxtonNet2RemoteHost>"]);
             Assert.Equal("8025", ClientFunctions.GetSetting(network, "<DAC_PaxtonNet2Port>")["<DAC_PaxtonNet2Port>"]);
+        }
+
+        [Fact]
+        public void InventryStaffFillTheGrid()
+        {
+            harness.Click(form, "btnGetInventryStaff");
+
+            var rows = harness.Run(() => harness.Field<DataGridView>(form, "dgvInventryUsers").Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow)
+                .Select(r => r.Cells["FirstName"].Value + " " + r.Cells["Surname"].Value + " " + r.Cells["EnableRecord"].Value + " " + r.Cells["DoorAccessControlUserId"].Value).ToList());
+            Assert.Equal(new[] { "Jo Bloggs 1 ", "Lee Former 0 ", "Pat Newcomer 1 ", "Sam Tester 1 4023" }, rows);
         }
 
         [Fact]
