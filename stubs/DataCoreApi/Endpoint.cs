@@ -35,7 +35,6 @@ namespace DataCoreApi
         public Type ReturnType { get; private set; }
         /// <summary>The record type its body carries (the element type for a collection), or null.</summary>
         public Type BodyType { get; private set; }
-        public bool BodyIsCollection { get; private set; }
         public ParameterInfo[] Parameters { get; private set; }
 
         public static Dictionary<string, Endpoint> Learn(Assembly library)
@@ -54,7 +53,6 @@ namespace DataCoreApi
                 endpoint.ReturnType = Unwrap(method.ReturnType);
                 foreach (var parameter in parameters.Where(p => IsRecord(ElementType(p.ParameterType) ?? p.ParameterType)))
                 {
-                    endpoint.BodyIsCollection = ElementType(parameter.ParameterType) != null;
                     endpoint.BodyType = ElementType(parameter.ParameterType) ?? parameter.ParameterType;
                 }
             }
