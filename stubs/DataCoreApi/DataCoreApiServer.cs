@@ -126,6 +126,9 @@ namespace DataCoreApi
         JObject Account(string user, string password) => accounts.FirstOrDefault(a =>
             string.Equals((string)a["Username"], user, StringComparison.OrdinalIgnoreCase) && (string)a["Password"] == password);
 
+        /// <summary>Which pupils are in which groups: a PupilGroupMember each.</summary>
+        List<JObject> GroupMembers => store.Records(typeof(SelvoNia.Structures.PupilGroupMember));
+
         object Answer(Endpoint endpoint, List<string> args, string body, System.Collections.Specialized.NameValueCollection headers)
         {
             var parsed = body.Length == 0 ? null : JToken.Parse(body);
@@ -151,6 +154,22 @@ namespace DataCoreApi
                 case "GetADUsers":
                     return directoryUsers.Where(u => args.All(a => ((string)u["DistinguishedName"]).EndsWith(a, StringComparison.OrdinalIgnoreCase)))
                         .Select(u => new JObject(u.Properties().Where(p => p.Name != "ADPassword"))).ToList();
+                case "AddPupilToGroup":
+                    GroupMembers.RemoveAll(m => (string)m["PupilID"] == args[0] && (string)m["GroupID"] == args[1]);
+                    GroupMembers.Add(JObject.FromObject(new SelvoNia.Structures.PupilGroupMember { PupilID = args[0], GroupID = args[1] }));
+                    return WriteAnswer(endpoint.ReturnType, true, args[1], 1, null);
+                case "DeletePupilFromGroup":
+                    int takenOut = GroupMembers.RemoveAll(m => (string)m["PupilID"] == args[0] && (string)m["GroupID"] == args[1]);
+                    return WriteAnswer(endpoint.ReturnType, takenOut > 0, args[1], takenOut, null);
+                case "ListPupilGroupMembers":
+                    return GroupMembers.Where(m => (string)m["GroupID"] == args[0]).ToList();
+                case "ListPupilGroupsBelongedTo":
+                    var groups = GroupMembers.Where(m => (string)m["PupilID"] == args[0]).Select(m => (string)m["GroupID"]).ToList();
+                    return store.Readable(typeof(SelvoNia.Structures.PupilGroup)).Where(g => groups.Contains((string)g["GroupID"])).ToList();
+                case "GetVisitorSignatures":
+                    var signatures = store.Values(endpoint.Noun);
+                    return parsed.Select(id => (string)id).Where(signatures.ContainsKey)
+                        .Select(id => new SelvoNia.Structures.VisitorSignature { VisitorID = id, Signature = (string)signatures[id] }).ToList();
             }
             if (endpoint.Name.Contains("Licen")) return Refuse(endpoint.ReturnType);
             if (parsed is JArray array && array.All(t => t is JValue))

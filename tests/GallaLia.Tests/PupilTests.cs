@@ -46,6 +46,12 @@ namespace GallaLia.Tests
             string group = Ok(ClientFunctions.AddPupilGroup(Net, new PupilGroup { GroupName = "Choir", Enabled = true }));
             Assert.Equal("Choir", Assert.Single(ClientFunctions.ListPupilGroups(Net, true)).GroupName);
             Ok(ClientFunctions.AddPupilToGroup(Net, "pupil-1", group));
+            Assert.Equal("pupil-1", Assert.Single(ClientFunctions.ListPupilGroupMembers(Net, group)).PupilID);
+            Assert.Equal("Choir", Assert.Single(ClientFunctions.ListPupilGroupsBelongedTo(Net, "pupil-1")).GroupName);
+            Assert.Empty(ClientFunctions.ListPupilGroupsBelongedTo(Net, "pupil-2"));
+            Ok(ClientFunctions.DeletePupilFromGroup(Net, "pupil-1", group));
+            Assert.Empty(ClientFunctions.ListPupilGroupMembers(Net, group));
+            Assert.Empty(ClientFunctions.ListPupilGroupsBelongedTo(Net, "pupil-1"));
             Ok(ClientFunctions.DeletePupilGroup(Net, group));
             Assert.Empty(ClientFunctions.ListPupilGroups(Net, true));
 

@@ -56,8 +56,11 @@ namespace GallaLia.Tests
 
             Ok(ClientFunctions.AddVisitorSignature(Net, id, "c2lnbmF0dXJl"));
             Assert.Equal("c2lnbmF0dXJl", ClientFunctions.GetVisitorSignature(Net, id)[id]);
+            var signature = Assert.Single(ClientFunctions.GetVisitorSignatures(Net, new List<string> { id, "no-signature" }));
+            Assert.Equal(new[] { id, "c2lnbmF0dXJl" }, new[] { signature.VisitorID, signature.Signature });
             Ok(ClientFunctions.DeleteVisitorSignature(Net, id));
             Assert.Equal("Fail", ClientFunctions.GetVisitorSignature(Net, id)["Result"]);
+            Assert.Empty(ClientFunctions.GetVisitorSignatures(Net, new List<string> { id }));
         }
 
         [Fact]
