@@ -133,6 +133,7 @@ namespace DataCoreApi
         {
             var parsed = body.Length == 0 ? null : JToken.Parse(body);
             string token = headers["SecurityToken"];
+            bool NamedMembership(JObject member) => (string)member["PupilID"] == args[0] && (string)member["GroupID"] == args[1];
             switch (endpoint.Name)
             {
                 case "GetSecurityToken":
@@ -155,11 +156,11 @@ namespace DataCoreApi
                     return directoryUsers.Where(u => args.All(a => ((string)u["DistinguishedName"]).EndsWith(a, StringComparison.OrdinalIgnoreCase)))
                         .Select(u => new JObject(u.Properties().Where(p => p.Name != "ADPassword"))).ToList();
                 case "AddPupilToGroup":
-                    GroupMembers.RemoveAll(m => (string)m["PupilID"] == args[0] && (string)m["GroupID"] == args[1]);
+                    GroupMembers.RemoveAll(NamedMembership);
                     GroupMembers.Add(JObject.FromObject(new SelvoNia.Structures.PupilGroupMember { PupilID = args[0], GroupID = args[1] }));
                     return WriteAnswer(endpoint.ReturnType, true, args[1], 1, null);
                 case "DeletePupilFromGroup":
-                    int takenOut = GroupMembers.RemoveAll(m => (string)m["PupilID"] == args[0] && (string)m["GroupID"] == args[1]);
+                    int takenOut = GroupMembers.RemoveAll(NamedMembership);
                     return WriteAnswer(endpoint.ReturnType, takenOut > 0, args[1], takenOut, null);
                 case "ListPupilGroupMembers":
                     return GroupMembers.Where(m => (string)m["GroupID"] == args[0]).ToList();
