@@ -27,7 +27,7 @@ namespace GallaLia
                 UserPrincipal currentUser = UserPrincipal.Current;
 
                 ADSSOData adssoData = new ADSSOData();
-                adssoData.ADGroupSID = group.Sid.ToString();
+                adssoData.ADGroupSID = group?.Sid.ToString();
                 adssoData.ADSID = currentUser.Sid.ToString();
                 adssoData.ADUsername = currentUser.SamAccountName;
 
@@ -56,7 +56,7 @@ namespace GallaLia
 
         public static List<ADUserResponse> GetADUsers(NetworkInfo networkInfo, string distinguishedNameFilter)
         {
-            HttpWebRequest webRequest = Helpers.CreateWebRequest(networkInfo, "GET", "/GetADUsers?distinguishedNameFilterString=" + distinguishedNameFilter, true);
+            HttpWebRequest webRequest = Helpers.CreateWebRequest(networkInfo, "GET", "/GetADUsers?distinguishedNameFilterString=" + WebUtility.UrlEncode(distinguishedNameFilter), true);
 
             List<ADUserResponse> response = Helpers.RunWebRequest<List<ADUserResponse>>(webRequest);
 

@@ -79,6 +79,7 @@ namespace GallaLia
             using (StreamWriter streamWriter = new StreamWriter(request.GetRequestStream()))
             {
                
+                streamWriter.Close();
                 HttpWebResponse response = (HttpWebResponse) request.GetResponse();
                 using (StreamReader streamReader = new StreamReader(response.GetResponseStream()))
                 {
@@ -154,6 +155,7 @@ namespace GallaLia
 
             using (StreamWriter streamWriter = new StreamWriter(request.GetRequestStream()))
             {
+                streamWriter.Close();
                 HttpWebResponse response = (HttpWebResponse) request.GetResponse();
                 using (StreamReader streamReader = new StreamReader(response.GetResponseStream()))
                 {
@@ -357,6 +359,7 @@ namespace GallaLia
                 streamWriter.Write(Payload);
                 streamWriter.Flush();
 
+                streamWriter.Close();
                 HttpWebResponse response = (HttpWebResponse) request.GetResponse();
                 using (StreamReader streamReader = new StreamReader(response.GetResponseStream()))
                 {

@@ -184,7 +184,7 @@ namespace GallaLia
 
         public static Dictionary<string, string> AddVisitorSignature(NetworkInfo networkInfo, string VisitorID, string Signature)
         {
-            HttpWebRequest httpWebRequest = Helpers.CreateWebRequest(networkInfo, "POST", "AddVisitorSignature/" + VisitorID + "/" + Signature, true);
+            HttpWebRequest httpWebRequest = Helpers.CreateWebRequest(networkInfo, "POST", "AddVisitorSignature/" + VisitorID + "/" + EscapePathSegment(Signature), true);
 
             return Helpers.RunWebRequest<Dictionary<string, string>>(httpWebRequest);
         }
@@ -501,6 +501,7 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(webRequest.GetRequestStream()))
             {
+                streamWriter.Close();
                 var response = (HttpWebResponse)webRequest.GetResponse();
                 using (var training_lsvw_view = new StreamReader(response.GetResponseStream()))
                 {
@@ -526,6 +527,7 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(webRequest.GetRequestStream()))
             {
+                streamWriter.Close();
                 var response = (HttpWebResponse)webRequest.GetResponse();
                 using (var training_lsvw_view = new StreamReader(response.GetResponseStream()))
                 {

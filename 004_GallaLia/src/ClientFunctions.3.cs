@@ -209,6 +209,7 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(httpWebRequest.GetRequestStream()))
             {
+                streamWriter.Close();
                 var httpResponse = (HttpWebResponse)httpWebRequest.GetResponse();
 
                 using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
@@ -434,6 +435,7 @@ namespace GallaLia
             using (var streamWriter = new StreamWriter(httpWebRequest.GetRequestStream()))
             {
 
+                streamWriter.Close();
                 var httpResponse = (HttpWebResponse)httpWebRequest.GetResponse();
 
                 using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
@@ -461,6 +463,7 @@ namespace GallaLia
             using (var streamWriter = new StreamWriter(httpWebRequest.GetRequestStream()))
             {
 
+                streamWriter.Close();
                 var httpResponse = (HttpWebResponse)httpWebRequest.GetResponse();
 
                 using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
@@ -525,6 +528,7 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(httpWebRequest.GetRequestStream()))
             {
+                streamWriter.Close();
                 var httpResponse = (HttpWebResponse)httpWebRequest.GetResponse();
 
                 using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))

@@ -241,7 +241,7 @@ namespace GallaLia {
         /// <para>[1] Value: blank if OK, DBSID that uses the email if EMailInUse</para></returns>
         public static Dictionary<string, string> IsEmailInUse(NetworkInfo networkInfo, string Email, string DBSID) {
             ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(AcceptAllCertifications);
-            HttpWebRequest httpRequest = (HttpWebRequest)WebRequest.Create(networkInfo.baseUrl + "IsEmailInUse/" + Email + "/" + DBSID);
+            HttpWebRequest httpRequest = (HttpWebRequest)WebRequest.Create(networkInfo.baseUrl + "IsEmailInUse/" + EscapePathSegment(Email) + "/" + DBSID);
             httpRequest.Method = "GET";
             httpRequest.Headers.Add("Username", networkInfo.userName);
             httpRequest.Headers.Add("Password", networkInfo.userPassword);

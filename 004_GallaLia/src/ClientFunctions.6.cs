@@ -292,6 +292,7 @@ namespace GallaLia
             using (var streamWriter = new StreamWriter(wr.GetRequestStream()))
             {
                
+                streamWriter.Close();
                 var httpResponse = (HttpWebResponse)wr.GetResponse();
                 using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
                 {
@@ -583,6 +584,7 @@ namespace GallaLia
                 wr.Proxy = Helpers.ConfigureProxy(networkInfo);
                 using (var streamWriter = new StreamWriter(wr.GetRequestStream()))
                 {
+                    streamWriter.Close();
                     var httpResponse = (HttpWebResponse)wr.GetResponse();
                     using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
                     {

@@ -216,6 +216,7 @@ namespace GallaLia
             {
 
 
+                streamWriter.Close();
                 HttpWebResponse response = (HttpWebResponse)request.GetResponse();
                 using (var sr = new StreamReader(response.GetResponseStream()))
                 {
@@ -314,6 +315,7 @@ namespace GallaLia
 
 
 
+                streamWriter.Close();
                 HttpWebResponse response = (HttpWebResponse)request.GetResponse();
                 using (var sr = new StreamReader(response.GetResponseStream()))
                 {

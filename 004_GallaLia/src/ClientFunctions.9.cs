@@ -650,7 +650,7 @@ namespace GallaLia
         public static List<BadgeOrder> GetSavedBadgeOrder(NetworkInfo networkInfo, string SavedOrder)
         {
             //! call the new endpoint and pass the parameters to the header
-            HttpWebRequest httpWebRequest = (HttpWebRequest)WebRequest.Create(networkInfo.baseUrl + "GetSavedBadgeOrder/" + SavedOrder);
+            HttpWebRequest httpWebRequest = (HttpWebRequest)WebRequest.Create(networkInfo.baseUrl + "GetSavedBadgeOrder/" + EscapePathSegment(SavedOrder));
             httpWebRequest.ContentType = "application/json";
             httpWebRequest.Method = "POST";
             httpWebRequest.Headers.Add("Username", networkInfo.userName);
@@ -662,6 +662,7 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(httpWebRequest.GetRequestStream()))
             {
+                streamWriter.Close();
                 HttpWebResponse httpWebResponse = (HttpWebResponse)httpWebRequest.GetResponse();
                 using (var streamReader = new StreamReader(httpWebResponse.GetResponseStream()))
                 {

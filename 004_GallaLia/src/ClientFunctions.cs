@@ -13,11 +13,11 @@ namespace GallaLia
     public sealed partial class ClientFunctions
     {
         /// <summary>
-        /// Certificate check for the calls that set their own: accepts every server certificate.
+        /// Certificate check for the calls that set their own: accepts a server certificate only when it validates.
         /// </summary>
         public static bool AcceptAllCertifications(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors)
         {
-            return true;
+            return sslPolicyErrors == SslPolicyErrors.None;
         }
 
         public static string GetCurrentDatabaseName(NetworkInfo networkInfo)
@@ -56,7 +56,7 @@ namespace GallaLia
 
         public static Dictionary<string, string> UpdateReleaseNotes(NetworkInfo networkInfo, string DBSID, string Url)
         {
-            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateReleaseNotes/" + DBSID + "/" + Url, true);
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateReleaseNotes/" + DBSID + "/" + EscapePathSegment(Url), true);
             var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
 
             return RetVal;
@@ -130,7 +130,7 @@ namespace GallaLia
 
         public static List<BasicVisitorDetails> VisitorsNamed(NetworkInfo networkInfo, String match)
         {
-            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "VisitorsNamed/" + match, true);
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "VisitorsNamed/" + EscapePathSegment(match), true);
             var RetVal = Helpers.RunWebRequest<List<BasicVisitorDetails>>(request);
 
             return RetVal;
@@ -372,14 +372,14 @@ namespace GallaLia
 
         public static Boolean SendPasswordReset(NetworkInfo networkInfo, string username, string key)
         {
-            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SendPasswordReset/"+ username + "/" + key, true);
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SendPasswordReset/"+ EscapePathSegment(username) + "/" + EscapePathSegment(key), true);
             var retVal = Helpers.RunWebRequest<Boolean>(request);
             return retVal;
         }
 
         public static Boolean CheckPasswordReset(NetworkInfo networkInfo, string username, string code)
         {
-            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CheckPasswordReset/"+ username + "/" + code, true);
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CheckPasswordReset/"+ EscapePathSegment(username) + "/" + EscapePathSegment(code), true);
             var retVal = Helpers.RunWebRequest<Boolean>(request);
             return retVal;
         }
@@ -454,7 +454,7 @@ namespace GallaLia
 
         public static Dictionary<string, string> UpdateComments(NetworkInfo networkInfo, string Guid, string Comments)
         {
-            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateComments/" + Guid +"/"+ Comments, true);
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateComments/" + Guid +"/"+ EscapePathSegment(Comments), true);
             var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
             return retVal;
         }
@@ -565,7 +565,7 @@ namespace GallaLia
 
         public static List<DBSExtendedRecord> ObtainExtendedDBSRecordsByDateLastModified(NetworkInfo networkInfo, bool IncludeStaff, bool IncludeNonStaff, DateTime DateLastModified)
         {
-            string sDateLastModified = System.Net.WebUtility.HtmlEncode(DateLastModified.ToString("yyyy-MM-dd"));
+            string sDateLastModified = System.Net.WebUtility.HtmlEncode(DateLastModified.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture));
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "ObtainExtendedDBSRecordsByDateLastModified/" + IncludeStaff.ToString() + "/" + IncludeNonStaff.ToString() + "/" + sDateLastModified, true);
             var retVal = Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);

@@ -55,9 +55,9 @@ namespace GallaLia
         /// Creates a new HTTP web request using the specified network information
         /// and URL path. This method initializes the request with the appropriate
         /// HTTP method and necessary headers, such as content type. By default,
-        /// it does not accept all certificates for HTTPS communication.
-        /// Use the overload that accepts a user-specified value for accepting
-        /// all certificates when required.
+        /// it sets no certificate check of its own for HTTPS communication.
+        /// Use the overload that takes acceptAllCerts to set one
+        /// when required.
         /// </summary>
         /// <param name="networkInfo">The network information containing the base URL and request configuration details.</param>
         /// <param name="method">The HTTP method to use for the request, such as "GET" or "POST".</param>
@@ -72,15 +72,15 @@ namespace GallaLia
         /// Creates a new HTTP web request using the specified network information, HTTP method,
         /// and URL path. The request is configured with the necessary headers, including
         /// HTTP method, content type, and optional proxy settings. If the specified host is
-        /// not locally registered in the application's logic, it can accept all certificates
-        /// if the <paramref name="acceptAllCerts"/> parameter is set to true. This enables HTTPS
-        /// requests to bypass strict certificate validation for specific use cases.
+        /// not locally registered in the application's logic, it sets a certificate check of its own
+        /// if the <paramref name="acceptAllCerts"/> parameter is set to true. That check accepts
+        /// only a server certificate that validates.
         /// </summary>
         /// <param name="networkInfo">The network information containing the base URL and request configuration details.</param>
         /// <param name="method">The HTTP method to use for the request, such as "GET" or "POST".</param>
         /// <param name="urlPath">The relative path for the request, which will be appended to the base URL of the network information.</param>
-        /// <param name="acceptAllCerts">Indicates whether the request should accept all SSL certificates,
-        /// bypassing the default certificate validation.</param>
+        /// <param name="acceptAllCerts">Indicates whether the request sets its own certificate check,
+        /// which accepts only certificates that validate.</param>
         /// <returns>A configured <see cref="HttpWebRequest"/> instance ready to be used for communication.</returns>
         internal static HttpWebRequest CreateWebRequest(NetworkInfo networkInfo, string method, string urlPath, bool acceptAllCerts)
         {
@@ -99,7 +99,7 @@ namespace GallaLia
             {
                 if (Uri.TryCreate(networkInfo.baseUrl, UriKind.RelativeOrAbsolute, out var uri) && !remoteHosts.Contains(uri.Host))
                 {
-                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => true;
+                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
                 }
             }
 
@@ -110,8 +110,8 @@ namespace GallaLia
         /// Creates a new HTTP web request without authentication using the specified network information,
         /// HTTP method, and URL path. The request is configured with headers, including the HTTP method
         /// and content type, along with optional proxy settings.
-        /// By default, SSL certificates are not accepted. Use the overload that accepts a
-        /// certificate acceptance preference if required.
+        /// By default, it sets no certificate check of its own. Use the overload that takes
+        /// acceptAllCerts if required.
         /// </summary>
         /// <param name="networkInfo">The network information containing the base URL and settings for the request.</param>
         /// <param name="method">The HTTP method to use for the request, such as "GET" or "POST".</param>
@@ -124,13 +124,13 @@ namespace GallaLia
 
         /// <summary>
         /// Creates a new HTTP web request without authentication using the specified network information, method, URL path,
-        /// and an option to accept all SSL certificates. The request is configured with the specified HTTP method,
+        /// and an option to set its own certificate check. The request is configured with the specified HTTP method,
         /// optional proxy settings, and content type.
         /// </summary>
         /// <param name="networkInfo">The network information containing the base URL and settings for the request.</param>
         /// <param name="method">The HTTP method to use for the request, such as "GET" or "POST".</param>
         /// <param name="urlPath">The relative path for the request, which will be appended to the base URL specified in the network information.</param>
-        /// <param name="acceptAllCerts">Indicates whether the request should accept all SSL certificates, bypassing certificate validation errors.</param>
+        /// <param name="acceptAllCerts">Indicates whether the request sets its own certificate check, which accepts only certificates that validate.</param>
         /// <returns>A configured <see cref="HttpWebRequest"/> instance ready to be used for making the request.</returns>
         internal static HttpWebRequest CreateWebRequestNoAuth(NetworkInfo networkInfo, string method, string urlPath, bool acceptAllCerts)
         {
@@ -144,7 +144,7 @@ namespace GallaLia
             {
                 if (Uri.TryCreate(networkInfo.baseUrl, UriKind.RelativeOrAbsolute, out var uri) && !remoteHosts.Contains(uri.Host))
                 {
-                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => true;
+                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
                 }
             }
 
@@ -164,12 +164,12 @@ namespace GallaLia
 
         /// <summary>
         /// Creates an HTTP web request with no authentication using the specified base URL, HTTP method,
-        /// URL path, and an option to accept all SSL certificates.
+        /// URL path, and an option to set its own certificate check.
         /// </summary>
         /// <param name="baseUrl">The base URL of the endpoint where the request will be directed.</param>
         /// <param name="method">The HTTP method to use for the request, such as "GET" or "POST".</param>
         /// <param name="urlPath">The relative path for the request, which will be appended to the base URL.</param>
-        /// <param name="acceptAllCerts">Specifies whether the request should accept all SSL certificates, bypassing SSL validation errors.</param>
+        /// <param name="acceptAllCerts">Specifies whether the request sets its own certificate check, which accepts only certificates that validate.</param>
         /// <returns>An instance of <see cref="HttpWebRequest"/> configured according to the specified parameters.</returns>
         internal static HttpWebRequest CreateWebRequestNoAuth(string baseUrl, string method, string urlPath, bool acceptAllCerts)
         {
@@ -182,7 +182,7 @@ namespace GallaLia
             {
                 if (Uri.TryCreate(baseUrl, UriKind.RelativeOrAbsolute, out var uri) && !remoteHosts.Contains(uri.Host))
                 {
-                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => true;
+                    request.ServerCertificateValidationCallback += (sender, certificate, chain, sslPolicyErrors) => sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
                 }
             }
 
@@ -249,11 +249,11 @@ namespace GallaLia
         /// <returns>Returns the HTTP web request after writing the serialized object.</returns>
         internal static HttpWebRequest WriteToWebRequest(HttpWebRequest httpWebRequest, object value)
         {
-            var encoder = new System.Text.ASCIIEncoding();
+            var encoder = new System.Text.UTF8Encoding();
             var data = encoder.GetBytes(JsonConvert.SerializeObject(value));
 
             httpWebRequest.ContentLength = data.Length;
-            httpWebRequest.Expect = _appJson;
+            httpWebRequest.Accept = _appJson;
 
             using (var stream = httpWebRequest.GetRequestStream())
             {
@@ -296,6 +296,7 @@ namespace GallaLia
                 HttpWebResponse response = (HttpWebResponse)ex.Response;
                 if (response != null && response.StatusCode == HttpStatusCode.Unauthorized)
                 {
+                    response.Close();
                     throw new DatastoreAuthException("Unauthorized", ex);
                 }
 
@@ -373,11 +374,11 @@ namespace GallaLia
         /// <returns>A task that represents the asynchronous operation, with the updated <see cref="HttpWebRequest"/> instance.</returns>
         internal static async Task<HttpWebRequest> WriteToWebRequestAsync(HttpWebRequest httpWebRequest, object value)
         {
-            var encoder = new System.Text.ASCIIEncoding();
+            var encoder = new System.Text.UTF8Encoding();
             var data = encoder.GetBytes(JsonConvert.SerializeObject(value));
 
             httpWebRequest.ContentLength = data.Length;
-            httpWebRequest.Expect = _appJson;
+            httpWebRequest.Accept = _appJson;
 
             using (var stream = await httpWebRequest.GetRequestStreamAsync())
             {
@@ -409,6 +410,7 @@ namespace GallaLia
                 HttpWebResponse response = (HttpWebResponse)ex.Response;
                 if (response != null && response.StatusCode == HttpStatusCode.Unauthorized)
                 {
+                    response.Close();
                     throw new DatastoreAuthException("Unauthorized", ex);
                 }
 
@@ -471,9 +473,9 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpWebResponse.GetResponseStream()))
             {
                 var body = streamReader.ReadToEnd();
-                var data = (JObject)JsonConvert.DeserializeObject(body);
+                var data = body.TrimStart().StartsWith("{") ? JObject.Parse(body) : null;
 
-                if (data.HasValues && data[key] != null)
+                if (data != null && data.HasValues && data[key] != null)
                 {
                     return data[key].Value<T>();
                 }
@@ -495,9 +497,9 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpWebResponse.GetResponseStream()))
             {
                 var body = await streamReader.ReadToEndAsync();
-                var data = (JObject)JsonConvert.DeserializeObject(body);
+                var data = body.TrimStart().StartsWith("{") ? JObject.Parse(body) : null;
 
-                if (data.HasValues && data[key] != null)
+                if (data != null && data.HasValues && data[key] != null)
                 {
                     return data[key].Value<T>();
                 }

@@ -202,10 +202,10 @@ namespace GallaLia.Tests
         [Fact]
         public void Cores()
         {
-            var core = RegistrationFunctions.Register(Net, "hw-1", "Reception core", "Reception");
+            var core = RegistrationFunctions.Register(Net, "hw-1", "Reception core", "Reception 1/2");
             RegistrationFunctions.Register(Net, "hw-2", "Gate core", "Gate");
 
-            Assert.Equal("Reception", RegistrationFunctions.GetRegisteredCoreByID(Net, core.ID).LocationName);
+            Assert.Equal("Reception 1/2", RegistrationFunctions.GetRegisteredCoreByID(Net, core.ID).LocationName);
             Assert.Equal(2, RegistrationFunctions.GetAllRegisteredCores(Net).Count);
             Assert.True(ClientFunctions.CheckCore(Net, core.ID.ToString()));
             Assert.False(ClientFunctions.CheckCore(Net, Guid.NewGuid().ToString()));

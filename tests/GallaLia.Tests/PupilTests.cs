@@ -197,6 +197,7 @@ namespace GallaLia.Tests
             Assert.Contains(ClientFunctions.getLanguages(Net, true), l => l.Isocode == "cy" && l.NativeName == "Cymraeg");
             Assert.Equal("Signing in visitors", Assert.Single(ClientFunctions.GetGuideList(Net)).Name);
             Assert.Contains("Signing in", ClientFunctions.GetGuide(Net, "guide-1"));
+            Assert.False(System.Net.ServicePointManager.ServerCertificateValidationCallback(null, null, null, System.Net.Security.SslPolicyErrors.RemoteCertificateChainErrors));
         }
     }
 }

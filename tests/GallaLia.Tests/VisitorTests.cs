@@ -19,12 +19,12 @@ namespace GallaLia.Tests
         [Fact]
         public void VisitorsSignInOutAndBackIn()
         {
-            var pat = Visitor("Pat Example");
+            var pat = Visitor("Zoë Example");
             pat.BasicDetails.VisitorID = Ok(ClientFunctions.SignInVisitor(Net, pat));
             Ok(ClientFunctions.SignInVisitor(Net, Visitor("Sam Tester")));
 
             Assert.Equal(2, ClientFunctions.getVisitorDetailsByDate(Net, DateTime.Today, DateTime.Today.AddDays(1), true, true, false, "").Count);
-            Assert.Equal("Pat Example", ClientFunctions.GetVisitorDetailsById(Net, pat.BasicDetails.VisitorID, true, true).BasicDetails.VisitorName);
+            Assert.Equal("Zoë Example", ClientFunctions.GetVisitorDetailsById(Net, pat.BasicDetails.VisitorID, true, true).BasicDetails.VisitorName);
 
             pat.BasicDetails.LastActivity = "Signed out";
             Assert.Equal(pat.BasicDetails.VisitorID, Ok(ClientFunctions.SignVisitorOut(Net, pat)));

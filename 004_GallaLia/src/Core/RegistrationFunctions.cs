@@ -9,7 +9,7 @@ namespace GallaLia.Core
 	{
 		public static RegisteredCore Register(NetworkInfo networkInfo, string hardwareID, string name, string locationName)
 		{
-			HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "PUT", "RegisterCore/{0}/{1}/{2}".FormatWith(hardwareID, name, locationName), true);
+			HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "PUT", "RegisterCore/{0}/{1}/{2}".FormatWith(hardwareID, Uri.EscapeDataString(name), Uri.EscapeDataString(locationName)), true);
 			return Helpers.GetResult<RegisteredCore>(request);
 		}
 
