@@ -681,7 +681,7 @@ namespace NorleTra.DoorAccessControl
                         }
                         else
                         {
-                            returnOut.Add("Failed to update Norletra DoorAccessControlUser table with Door Solution User Id: " + norletraUser.Id + " (" + norletraUser.FirstName + " " + norletraUser.Surname + ")");
+                            returnOut.Add("Failed to update Norletra DoorAccessControlUser table with Door Solution User Id: " + doorSolutionUserId + " (" + norletraUser.FirstName + " " + norletraUser.Surname + ")");
 
                             // if SQL add error then remove account from door access control database - to keep database integrity with NorleTra 
                             // Otherwise we'll have a Door Access Control record which doesn't have an Norletra-side 'association' and will therefore try and add it again next time
@@ -738,6 +738,10 @@ namespace NorleTra.DoorAccessControl
             {
                 System.Diagnostics.Debug.WriteLine("SQL Error: " + ex.Message);
                 return false;
+            }
+            finally
+            {
+                _conn.Dispose();
             }
             return true;
         }
@@ -933,6 +937,11 @@ namespace NorleTra.DoorAccessControl
             if (parsedResult)
             {
                 Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + DoorUserId).UsersList();
+                if (users.Count != 1)
+                {
+                    return false;
+                }
+
                 IUserView user = users[intUserId];
                 bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
                     user.FirstName, user.MiddleName, user.Surname, "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
@@ -952,6 +961,11 @@ namespace NorleTra.DoorAccessControl
             if (parsedResult)
             {
                 Dictionary<int, IUserView> users = PaxtonNet2OemClient.ViewUserRecords("userId=" + DoorUserId).UsersList();
+                if (users.Count != 1)
+                {
+                    return false;
+                }
+
                 IUserView user = users[intUserId];
                 DateTime DisableDateTime = DateTime.Now.AddHours(-24);
                 bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,

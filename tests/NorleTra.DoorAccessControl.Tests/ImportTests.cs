@@ -78,11 +78,9 @@ namespace NorleTra.DoorAccessControl.Tests
 
             var log = instance.ImportNorletraUsersIntoDoorProviderDatabase("Data Source=127.0.0.1,1;Initial Catalog=NorletraV4;User id=sa;Password=x;Connect Timeout=2;", users, 1, 1);
 
-            Assert.Equal(new[]
-            {
-                "Failed to update Norletra DoorAccessControlUser table with Door Solution User Id: 0 (Sam Unsaved)",
-                "Users added: 1, Users updated: 0, Users removed due to sync error: 1, Added to NorleTra Association table: 0",
-            }, log);
+            Assert.Equal(2, log.Count);
+            Assert.Matches(@"^Failed to update Norletra DoorAccessControlUser table with Door Solution User Id: [1-9][0-9]* \(Sam Unsaved\)$", log[0]);
+            Assert.Equal("Users added: 1, Users updated: 0, Users removed due to sync error: 1, Added to NorleTra Association table: 0", log[1]);
             Assert.DoesNotContain(instance.GetUsers(false), u => u.Surname == "Unsaved");
         }
 

@@ -211,6 +211,8 @@ namespace NorleTra.DoorAccessControl.Tests
 
             Assert.False(instance.EnableVisitorAccount("seven", DateTime.Now));
             Assert.False(instance.DisableVisitorAccount("seven"));
+            Assert.False(instance.EnableVisitorAccount("99999", DateTime.Now));
+            Assert.False(instance.DisableVisitorAccount("99999"));
         }
 
         [Fact]
