@@ -101,11 +101,12 @@ namespace CTestApp
         /// <summary>
         /// Must run before AuthenticateOperator, which uses the client built here. Host and port
         /// are re-read from the text boxes first, so each sign-in creates a fresh client against
-        /// whatever the boxes hold at that moment.
+        /// whatever the boxes hold at that moment. The previous client stops watching the door first.
         /// </summary>
         private void CreateClient()
         {
             SetPaxtonCredentials();
+            _net2Client?.StopMonitoringAcu(hardcodedDoorId);
             _net2Client = new OemClient(REMOTE_HOST, REMOTE_PORT);
 
             // A non-null LastErrorMessage is logged, but sign-in carries on to
@@ -347,6 +348,10 @@ namespace CTestApp
                         catch (Exception ex)
                         {
                             WriteEventLogEntry("SQL Error: " + ex.Message);
+                        }
+                        finally
+                        {
+                            conn.Dispose();
                         }
 
 

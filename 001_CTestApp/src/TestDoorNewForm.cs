@@ -112,7 +112,7 @@ namespace CTestApp
             try
             {
                 paxtonNet2OperatorAccount = new PaxtonNet2Instance();
-                paxtonNet2OperatorAccount.CreateInstance("doorserver.example", 8025, "operator", "<password>");
+                paxtonNet2OperatorAccount.CreateInstance("doorserver.example", 8025, System.Configuration.ConfigurationManager.AppSettings["DoorServerOperator"], System.Configuration.ConfigurationManager.AppSettings["DoorServerPassword"]);
 
                 // The listener watches just the one door. The AccessEvent handler is attached
                 // after the listener exists, so no event is delivered to OnDoorEvent before this

@@ -44,6 +44,8 @@ namespace CTestApp.Tests
             Configure(config =>
             {
                 config.AppSettings.Settings.Add("NorletraDataCoreApiUrl", ApiUrl);
+                config.AppSettings.Settings.Add("DoorServerOperator", "operator");
+                config.AppSettings.Settings.Add("DoorServerPassword", "<password>");
                 config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("NorletraDatabase", "Data Source=127.0.0.1," + Sql.Port + ";Initial Catalog=NorletraV4;User id=sa;Password=<DB_PASSWORD>;"));
                 config.ConnectionStrings.ConnectionStrings.Add(new ConnectionStringSettings("InventryDatabase", "Data Source=127.0.0.1," + Sql.Port + ";Initial Catalog=InventryV4;User id=sa;Password=<password>;"));
             });
