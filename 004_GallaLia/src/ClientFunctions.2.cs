@@ -527,7 +527,6 @@ namespace GallaLia
 
             using (var streamWriter = new StreamWriter(webRequest.GetRequestStream()))
             {
-                streamWriter.Close();
                 var response = (HttpWebResponse)webRequest.GetResponse();
                 using (var training_lsvw_view = new StreamReader(response.GetResponseStream()))
                 {
