@@ -279,7 +279,7 @@ namespace CTestApp
             this.txtNorletraID2.Name = "txtNorletraID2";
             this.txtNorletraID2.Size = new System.Drawing.Size(262, 56);
             this.txtNorletraID2.TabIndex = 25;
-            this.txtNorletraID2.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtPaxtonGuidSignIn_KeyPress);
+            this.txtNorletraID2.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtNorletraID2_KeyPress);
             // 
             // btnImportNorletraStaff
             // 

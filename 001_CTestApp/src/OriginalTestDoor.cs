@@ -769,7 +769,7 @@ namespace CTestApp
         /// the current time, opening the door if allowed and writing either an access event or a
         /// refusal event. Zero rows and several rows are both refused with the same log message.
         /// </summary>
-        private void txtPaxtonGuidSignIn_KeyPress(object sender, KeyPressEventArgs e)
+        private void txtNorletraID2_KeyPress(object sender, KeyPressEventArgs e)
         {
             //txtNorletraID2 is the txtBox for the Norletra Barcode scan base111122
             if (e.KeyChar == (char)Keys.Enter)

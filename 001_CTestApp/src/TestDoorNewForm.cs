@@ -95,7 +95,7 @@ namespace CTestApp
         private System.Windows.Forms.Button btnPushToPaxton;
         private System.Windows.Forms.Button btnGetDoorAccessUserList;
         private System.Windows.Forms.Button btnSavePaxtonSettings;
-        private System.Windows.Forms.Button btnEnableUuser;
+        private System.Windows.Forms.Button btnEnableUser;
         private System.Windows.Forms.Button btnDisableUser;
 
         public TestDoorNewForm()
@@ -584,7 +584,7 @@ namespace CTestApp
             ClientFunctions.SetSetting(networkInfo, "<DAC_PaxtonNet2Password>", "<password>");
         }
 
-        private void btnEnableUuser_Click(object sender, EventArgs e)
+        private void btnEnableUser_Click(object sender, EventArgs e)
         {
             // Enables the door-server user with fixed id 6477. The call's result is not checked.
             paxtonNet2OperatorAccount.EnableUserInDoorAccessDatabase(6477);
@@ -661,7 +661,7 @@ namespace CTestApp
             this.btnPushToPaxton = new System.Windows.Forms.Button();
             this.btnGetDoorAccessUserList = new System.Windows.Forms.Button();
             this.btnSavePaxtonSettings = new System.Windows.Forms.Button();
-            this.btnEnableUuser = new System.Windows.Forms.Button();
+            this.btnEnableUser = new System.Windows.Forms.Button();
             this.btnDisableUser = new System.Windows.Forms.Button();
             ((System.ComponentModel.ISupportInitialize)(this.bindingSource1)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.dataGridView1)).BeginInit();
@@ -1099,15 +1099,15 @@ namespace CTestApp
             this.btnSavePaxtonSettings.UseVisualStyleBackColor = true;
             this.btnSavePaxtonSettings.Click += new System.EventHandler(this.btnSavePaxtonSettings_Click);
             // 
-            // btnEnableUuser
+            // btnEnableUser
             // 
-            this.btnEnableUuser.Location = new System.Drawing.Point(1125, 272);
-            this.btnEnableUuser.Name = "btnEnableUuser";
-            this.btnEnableUuser.Size = new System.Drawing.Size(150, 59);
-            this.btnEnableUuser.TabIndex = 69;
-            this.btnEnableUuser.Text = "Enable User";
-            this.btnEnableUuser.UseVisualStyleBackColor = true;
-            this.btnEnableUuser.Click += new System.EventHandler(this.btnEnableUuser_Click);
+            this.btnEnableUser.Location = new System.Drawing.Point(1125, 272);
+            this.btnEnableUser.Name = "btnEnableUser";
+            this.btnEnableUser.Size = new System.Drawing.Size(150, 59);
+            this.btnEnableUser.TabIndex = 69;
+            this.btnEnableUser.Text = "Enable User";
+            this.btnEnableUser.UseVisualStyleBackColor = true;
+            this.btnEnableUser.Click += new System.EventHandler(this.btnEnableUser_Click);
             // 
             // btnDisableUser
             // 
@@ -1125,7 +1125,7 @@ namespace CTestApp
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(1610, 814);
             this.Controls.Add(this.btnDisableUser);
-            this.Controls.Add(this.btnEnableUuser);
+            this.Controls.Add(this.btnEnableUser);
             this.Controls.Add(this.btnSavePaxtonSettings);
             this.Controls.Add(this.btnGetDoorAccessUserList);
             this.Controls.Add(this.btnPushToPaxton);

@@ -182,7 +182,7 @@ namespace CTestApp.Tests
             {
                 harness.Click(form, "btnClear");
                 harness.Type(form, "txtNorletraID2", id);
-                harness.Handle(form, "txtPaxtonGuidSignIn_KeyPress", null, new System.Windows.Forms.KeyPressEventArgs('\r'));
+                harness.Handle(form, "txtNorletraID2_KeyPress", null, new System.Windows.Forms.KeyPressEventArgs('\r'));
                 return Log();
             }
 

@@ -144,7 +144,7 @@ namespace CTestApp.Tests
         {
             harness.Click(form, "btnDisableUser");
             Assert.False(window.DoorServer.GetUser(6477).ActiveAccount);
-            harness.Click(form, "btnEnableUuser");
+            harness.Click(form, "btnEnableUser");
             Assert.True(window.DoorServer.GetUser(6477).ActiveAccount);
         }
 
