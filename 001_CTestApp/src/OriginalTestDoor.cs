@@ -196,10 +196,10 @@ namespace CTestApp
 
             foreach (DataRow norletraUser in dtUserRecords.Rows)
             {
-                // DateTime.Parse("0001-01-01") gives DateTime.MinValue, the value kept for enabled
+                // DateTime.MinValue is the value kept for enabled
                 // records. It is passed in AddNewUser's expiryDate slot and in the matching slot
                 // of UpdateUserRecord.
-                DateTime norletraUserActivationDate = DateTime.Parse("0001-01-01"); //Blank DateTime value
+                DateTime norletraUserActivationDate = DateTime.MinValue; //Blank DateTime value
                 //Determine if the end activation date for the user
                 if (norletraUser["EnableRecord"].ToString() != "1")
                 {
@@ -378,11 +378,9 @@ namespace CTestApp
                                              DateTime activationDate, int cardNumber, int cardTypeId, bool active, string faxNo, DateTime expiryDate, string[] customFields, Image userPicture)
         {
 
-            int addNewUserResult = _net2Client.AddNewUser(accessLevelId, departmentId, antiPassbackInd, alarmUserInd, firstName, middleName,
+            return _net2Client.AddNewUser(accessLevelId, departmentId, antiPassbackInd, alarmUserInd, firstName, middleName,
                                              surname, telephoneNo, telephoneExtension, pinCode, pictureFileName,
                                              activationDate, cardNumber, cardTypeId, active, faxNo, expiryDate, customFields, userPicture);
-
-            return addNewUserResult;
         }
 
         /// <summary>
@@ -649,7 +647,7 @@ namespace CTestApp
         /// </summary>
         private void btnAddUser_Click(object sender, EventArgs e)
         {
-            int newUserId = AddNewUser(1, 0, false, false, "NorleTra", "", "UtilityTest", "07700 900111", "", "2222", "", DateTime.Now, 75244403, 0, true, "", DateTime.Parse("0001-01-01"), null, null);
+            int newUserId = AddNewUser(1, 0, false, false, "NorleTra", "", "UtilityTest", "07700 900111", "", "2222", "", DateTime.Now, 75244403, 0, true, "", DateTime.MinValue, null, null);
             WriteEventLogEntry("NorleTra UtilityTest created: User ID: " + newUserId.ToString());
 
             var res = MessageBox.Show("User Added Successfully with ID " + newUserId.ToString() + "\n\n\nAdd new user ID to other user text boxes", "Add", MessageBoxButtons.YesNo);
@@ -774,8 +772,7 @@ namespace CTestApp
             //txtNorletraID2 is the txtBox for the Norletra Barcode scan base111122
             if (e.KeyChar == (char)Keys.Enter)
             {
-                DataTable dtUserRecords = new DataTable(); //Create datatable to hold data
-                dtUserRecords = GetNorletraUsers();
+                DataTable dtUserRecords = GetNorletraUsers();
 
                 if (dtUserRecords.Rows.Count == 1)
                 {
@@ -850,7 +847,7 @@ namespace CTestApp
 
             int accessLevel = int.Parse(lookUpEditAccessLevels.EditValue.ToString());
             int department = int.Parse(lookUpEditDepartments.EditValue.ToString());
-            int result = AddNewUser(accessLevel, department, false, false, "Pat", "Morgan", "Example", "07700 900123", "", "2222", "", DateTime.Now, 75244403, 0, true, "", DateTime.Parse("0001-01-01"), null, null);
+            int result = AddNewUser(accessLevel, department, false, false, "Pat", "Morgan", "Example", "07700 900123", "", "2222", "", DateTime.Now, 75244403, 0, true, "", DateTime.MinValue, null, null);
             WriteEventLogEntry("Result: " + result.ToString());
         }
 

@@ -291,7 +291,7 @@ namespace CTestApp
 
         private void btnAddUser_Click(object sender, EventArgs e)
         {
-            // Builds a sample User with a fixed token number and type. EndDate parses to
+            // Builds a sample User with a fixed token number and type. EndDate is
             // DateTime.MinValue, the earliest DateTime value.
             User u = new User()
             {
@@ -300,7 +300,7 @@ namespace CTestApp
                 Surname = "Example",
                 PinCode = "1239",
                 StartDate = DateTime.Now,
-                EndDate = DateTime.Parse("0001-01-01"),
+                EndDate = DateTime.MinValue,
                 TokenId = 12345679,
                 TokenTypeId = 6,
                 ActiveAccount = true,
@@ -309,9 +309,9 @@ namespace CTestApp
 
         private void txtScanCard_KeyPress(object sender, KeyPressEventArgs e)
         {
-            // Character 13 is carriage return, which is what Enter sends. The typed card text is
+            // Keys.Enter is the carriage return that Enter sends. The typed card text is
             // never read: any Enter opens the door with the two-argument overload.
-            if (e.KeyChar == (char)13)
+            if (e.KeyChar == (char)Keys.Enter)
             {
                 if (paxtonNet2OperatorAccount.OpenDoor(SilverCaseDoorId, TestPersonName))
                 {
@@ -403,16 +403,16 @@ namespace CTestApp
                 // With no match, p keeps the default values described on fakeUser.
                 var p = fakeDbUsers.Find(x => x.DAC_VisitorID == userAccount.Id);
 
-                // The null-conditional and ?? operators turn null strings into "". For example,
+                // The ?? operator turns null strings into "". For example,
                 // account Id 12 with a null Surname and no match gives DAC_DoorProviderID 0,
                 // DAC_AccountID 12, and "" for AccountName, VisitorID and VisitorName.
                 localVisitorBoundList.Add(new DAC_VisitorCardAssignment
                 {
                     DAC_DoorProviderID = p.DAC_ProviderID,
                     DAC_AccountID = userAccount.Id,
-                    DAC_AccountName = userAccount.Surname?.ToString() ?? "",
-                    VisitorID = p.ID?.ToString() ?? "",
-                    VisitorName = p.Name?.ToString() ?? ""
+                    DAC_AccountName = userAccount.Surname ?? "",
+                    VisitorID = p.ID ?? "",
+                    VisitorName = p.Name ?? ""
                 });
             }
 
