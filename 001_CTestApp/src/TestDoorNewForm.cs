@@ -71,7 +71,7 @@ namespace CTestApp
         private System.Windows.Forms.Button btnPaxtonVisitorAccounts;
         private System.Windows.Forms.Button btnLoadVisitorCardOverview;
         private System.Windows.Forms.BindingSource bindingSource1;
-        private System.Windows.Forms.DataGridView dataGridView1;
+        private System.Windows.Forms.DataGridView dgvVisitorCardOverview;
         private System.Windows.Forms.Button btnRemoveCardFromUser;
         private System.Windows.Forms.Button btnAssignVisitorCardToVisitor;
         private System.Windows.Forms.ComboBox drpVisitorList;
@@ -418,8 +418,8 @@ namespace CTestApp
 
             // Generates one column per public property of DAC_VisitorCardAssignment. Since the
             // source is a plain List, the grid does not see rows added to it later.
-            dataGridView1.AutoGenerateColumns = true;
-            dataGridView1.DataSource = localVisitorBoundList;
+            dgvVisitorCardOverview.AutoGenerateColumns = true;
+            dgvVisitorCardOverview.DataSource = localVisitorBoundList;
 
             MessageBox.Show("You would then look at DoorAccessControlUser table and match entries with pulled Door Provider data (displayed now)");
         }
@@ -637,7 +637,7 @@ namespace CTestApp
             this.btnPaxtonVisitorAccounts = new System.Windows.Forms.Button();
             this.btnLoadVisitorCardOverview = new System.Windows.Forms.Button();
             this.bindingSource1 = new System.Windows.Forms.BindingSource(this.components);
-            this.dataGridView1 = new System.Windows.Forms.DataGridView();
+            this.dgvVisitorCardOverview = new System.Windows.Forms.DataGridView();
             this.btnRemoveCardFromUser = new System.Windows.Forms.Button();
             this.btnAssignVisitorCardToVisitor = new System.Windows.Forms.Button();
             this.drpVisitorList = new System.Windows.Forms.ComboBox();
@@ -664,7 +664,7 @@ namespace CTestApp
             this.btnEnableUser = new System.Windows.Forms.Button();
             this.btnDisableUser = new System.Windows.Forms.Button();
             ((System.ComponentModel.ISupportInitialize)(this.bindingSource1)).BeginInit();
-            ((System.ComponentModel.ISupportInitialize)(this.dataGridView1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.dgvVisitorCardOverview)).BeginInit();
             this.tabControl1.SuspendLayout();
             this.tabPage1.SuspendLayout();
             this.tabPage2.SuspendLayout();
@@ -852,17 +852,17 @@ namespace CTestApp
             this.btnLoadVisitorCardOverview.UseVisualStyleBackColor = true;
             this.btnLoadVisitorCardOverview.Click += new System.EventHandler(this.btnLoadVisitorCardOverview_Click);
             // 
-            // dataGridView1
+            // dgvVisitorCardOverview
             // 
-            this.dataGridView1.AllowUserToAddRows = false;
-            this.dataGridView1.AllowUserToDeleteRows = false;
-            this.dataGridView1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill;
-            this.dataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
-            this.dataGridView1.Location = new System.Drawing.Point(162, 6);
-            this.dataGridView1.Name = "dataGridView1";
-            this.dataGridView1.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect;
-            this.dataGridView1.Size = new System.Drawing.Size(912, 224);
-            this.dataGridView1.TabIndex = 55;
+            this.dgvVisitorCardOverview.AllowUserToAddRows = false;
+            this.dgvVisitorCardOverview.AllowUserToDeleteRows = false;
+            this.dgvVisitorCardOverview.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill;
+            this.dgvVisitorCardOverview.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
+            this.dgvVisitorCardOverview.Location = new System.Drawing.Point(162, 6);
+            this.dgvVisitorCardOverview.Name = "dgvVisitorCardOverview";
+            this.dgvVisitorCardOverview.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect;
+            this.dgvVisitorCardOverview.Size = new System.Drawing.Size(912, 224);
+            this.dgvVisitorCardOverview.TabIndex = 55;
             // 
             // btnRemoveCardFromUser
             // 
@@ -944,7 +944,7 @@ namespace CTestApp
             this.tabPage1.Controls.Add(this.drpAccessLevels);
             this.tabPage1.Controls.Add(this.btnLoadVisitorCardOverview);
             this.tabPage1.Controls.Add(this.dtpTime);
-            this.tabPage1.Controls.Add(this.dataGridView1);
+            this.tabPage1.Controls.Add(this.dgvVisitorCardOverview);
             this.tabPage1.Controls.Add(this.dtpDate);
             this.tabPage1.Controls.Add(this.btnRemoveCardFromUser);
             this.tabPage1.Controls.Add(this.btnAssignVisitorCardToVisitor);
@@ -1154,7 +1154,7 @@ namespace CTestApp
             this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.TestDoorNewForm_FormClosed);
             this.Load += new System.EventHandler(this.TestDoorNewForm_Load);
             ((System.ComponentModel.ISupportInitialize)(this.bindingSource1)).EndInit();
-            ((System.ComponentModel.ISupportInitialize)(this.dataGridView1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.dgvVisitorCardOverview)).EndInit();
             this.tabControl1.ResumeLayout(false);
             this.tabPage1.ResumeLayout(false);
             this.tabPage2.ResumeLayout(false);

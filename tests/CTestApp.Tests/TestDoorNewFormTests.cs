@@ -120,7 +120,7 @@ namespace CTestApp.Tests
 
             harness.Click(form, "btnLoadVisitorCardOverview");
             Assert.Contains("You would then look at DoorAccessControlUser table and match entries with pulled Door Provider data (displayed now)", harness.Messages);
-            var rows = harness.Run(() => harness.Field<DataGridView>(form, "dataGridView1").Rows.Cast<DataGridViewRow>()
+            var rows = harness.Run(() => harness.Field<DataGridView>(form, "dgvVisitorCardOverview").Rows.Cast<DataGridViewRow>()
                 .Select(r => r.Cells["DAC_AccountID"].Value + " " + r.Cells["DAC_AccountName"].Value + " " + r.Cells["DAC_DoorProviderID"].Value).ToList());
             Assert.Equal(new[] { "7002 Card 1 0", "7001 Card 2 0" }, rows);
         }
