@@ -998,14 +998,14 @@ namespace NorleTra.DoorAccessControl
 
         public List<SelvoNia.DoorAccessControl.Department> GetDepartments()
         {
-            List<SelvoNia.DoorAccessControl.Department> accessLevels = new List<SelvoNia.DoorAccessControl.Department>();
-            IDepartments accessLevelsGetter = PaxtonNet2OemClient.ViewDepartments();
-            foreach (KeyValuePair<int, string> accessLevel in accessLevelsGetter.DepartmentsDictionary())
+            List<SelvoNia.DoorAccessControl.Department> departments = new List<SelvoNia.DoorAccessControl.Department>();
+            IDepartments departmentsGetter = PaxtonNet2OemClient.ViewDepartments();
+            foreach (KeyValuePair<int, string> department in departmentsGetter.DepartmentsDictionary())
             {
-                accessLevels.Add(new SelvoNia.DoorAccessControl.Department() { ID = accessLevel.Key, Name = accessLevel.Value });
+                departments.Add(new SelvoNia.DoorAccessControl.Department() { ID = department.Key, Name = department.Value });
             }
 
-            return accessLevels;
+            return departments;
         }
 
         // Check for installation of Redistributable 
