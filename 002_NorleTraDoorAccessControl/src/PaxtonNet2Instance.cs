@@ -346,12 +346,12 @@ namespace NorleTra.DoorAccessControl
                 // Flipping the alarm user to force a change - with the expiry date cleared
                 PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, !alarmUser,
                     user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
-                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Parse("0001-01-01"), null);
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.MinValue, null);
 
                 // restore back to original setting with the expiry date cleared
                 return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, alarmUser,
                     user.FirstName, user.MiddleName, user.Surname, user.Telephone, user.Extension, user.PIN,
-                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.Parse("0001-01-01"), null);
+                    user.Picture, user.ActivationDate, user.Active, user.Fax, DateTime.MinValue, null);
             }
             catch (Exception ex)
             {
@@ -376,12 +376,10 @@ namespace NorleTra.DoorAccessControl
                         "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
                         true, "", disableAccount, null);
 
-                    bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId,
+                    return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId,
                         user.AntiPassbackUser, alarmUser, norletraUser.FirstName, norletraUser.MiddleName, norletraUser.Surname,
                         "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
                         true, "", disableAccount, null);
-
-                    return result;
                 }
                 return false;
             }
@@ -584,7 +582,7 @@ namespace NorleTra.DoorAccessControl
 
         private DateTime SetDateTimeForPaxtonAccount(SelvoNia.DoorAccessControl.User norletraUser)
         {
-            var norletraUserActivationDate = DateTime.Parse("0001-01-01");
+            var norletraUserActivationDate = DateTime.MinValue;
             if (!norletraUser.ActiveAccount)
             {
                 norletraUserActivationDate = DateTime.Now.AddDays(-1);
@@ -723,8 +721,8 @@ namespace NorleTra.DoorAccessControl
                 "END COMMIT TRANSACTION ";
             _command.Parameters.AddWithValue("@Id", Guid.NewGuid().ToString());
             _command.Parameters.AddWithValue("@DoorAccessId", DoorSolutionUserId);
-            _command.Parameters.AddWithValue("@UserId", (object)NorletraUserGuid ?? "");
-            _command.Parameters.AddWithValue("@DoorType", (object)DoorType ?? "");
+            _command.Parameters.AddWithValue("@UserId", NorletraUserGuid ?? "");
+            _command.Parameters.AddWithValue("@DoorType", DoorType ?? "");
             _command.Parameters.AddWithValue("@UserType", ((char)UserType).ToString());
             _command.Connection = _conn;
 
@@ -846,9 +844,7 @@ namespace NorleTra.DoorAccessControl
             List<SelvoNia.DoorAccessControl.EventEntry> eventEntries = new List<SelvoNia.DoorAccessControl.EventEntry>();
             foreach (EventsSet.EventRow row in iEvents.EventsDataSource.Event)
             {
-                SelvoNia.DoorAccessControl.EventEntry eventEntry = new SelvoNia.DoorAccessControl.EventEntry();
-                eventEntry = ConvertEventRowToEventEntry(row);
-                eventEntries.Add(eventEntry);
+                eventEntries.Add(ConvertEventRowToEventEntry(row));
             }
 
             // As the Paxton controller does not always sort the order by which events come back from the Controller
@@ -869,8 +865,7 @@ namespace NorleTra.DoorAccessControl
         public List<SelvoNia.DoorAccessControl.EventEntry> GetDoorScanEvents(DateTime startDate, DateTime endDate, bool orderEventsByNewestFirst)
         {
             // get event entries from Door Controller with events
-            List<SelvoNia.DoorAccessControl.EventEntry> eventEntries = new List<SelvoNia.DoorAccessControl.EventEntry>();
-            eventEntries = GetEventLogs(startDate, endDate, orderEventsByNewestFirst);
+            List<SelvoNia.DoorAccessControl.EventEntry> eventEntries = GetEventLogs(startDate, endDate, orderEventsByNewestFirst);
 
             List<SelvoNia.DoorAccessControl.EventEntry> eventEntryConfirmedDoorOpens = new List<SelvoNia.DoorAccessControl.EventEntry>();
 
@@ -925,9 +920,7 @@ namespace NorleTra.DoorAccessControl
         {
             List<SelvoNia.DoorAccessControl.User> users = GetUsers(true);
             
-            List<SelvoNia.DoorAccessControl.User> visitorAccounts = users.FindAll(item => item.Department.ToLower() == "norletra visitor accounts").OrderBy(x => x.Surname).ToList();
-
-            return visitorAccounts;
+            return users.FindAll(item => item.Department.ToLower() == "norletra visitor accounts").OrderBy(x => x.Surname).ToList();
         }
 
         public bool EnableVisitorAccount(string DoorUserId, DateTime ExpiryDateTime)
@@ -943,10 +936,9 @@ namespace NorleTra.DoorAccessControl
                 }
 
                 IUserView user = users[intUserId];
-                bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
+                return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
                     user.FirstName, user.MiddleName, user.Surname, "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
                     true, "", ExpiryDateTime, null);
-                return result;
             }
             else
             {
@@ -968,10 +960,9 @@ namespace NorleTra.DoorAccessControl
 
                 IUserView user = users[intUserId];
                 DateTime DisableDateTime = DateTime.Now.AddHours(-24);
-                bool result = PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
+                return PaxtonNet2OemClient.UpdateUserRecord(user.UserId, user.AccessLevelId, user.DepartmentId, user.AntiPassbackUser, user.AlarmUser,
                     user.FirstName, user.MiddleName, user.Surname, "", user.Extension, user.PIN, user.Picture, user.ActivationDate,
                     true, "", DisableDateTime, null);
-                return result;
             }
             else
             {
