@@ -582,12 +582,12 @@ namespace NorleTra.DoorAccessControl
 
         private DateTime SetDateTimeForPaxtonAccount(SelvoNia.DoorAccessControl.User norletraUser)
         {
-            var norletraUserActivationDate = DateTime.MinValue;
+            var norletraUserExpiryDate = DateTime.MinValue;
             if (!norletraUser.ActiveAccount)
             {
-                norletraUserActivationDate = DateTime.Now.AddDays(-1);
+                norletraUserExpiryDate = DateTime.Now.AddDays(-1);
             }
-            return norletraUserActivationDate;
+            return norletraUserExpiryDate;
         }
 
         // Norletra Users passed in have a mix of active and disabled accounts.
