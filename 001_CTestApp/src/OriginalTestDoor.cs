@@ -199,7 +199,7 @@ namespace CTestApp
                 // DateTime.MinValue is the value kept for enabled
                 // records. It is passed in AddNewUser's expiryDate slot and in the matching slot
                 // of UpdateUserRecord.
-                DateTime norletraUserActivationDate = DateTime.MinValue; //Blank DateTime value
+                DateTime norletraUserExpiryDate = DateTime.MinValue; //Blank DateTime value
                 //Determine if the end activation date for the user
                 if (norletraUser["EnableRecord"].ToString() != "1")
                 {
@@ -207,7 +207,7 @@ namespace CTestApp
                     // the expiry to this time yesterday, so the record is already expired when it
                     // is written. For example, a run at 10:00 gives an expiry of 10:00 the day
                     // before.
-                    norletraUserActivationDate = DateTime.Now.AddDays(-1);
+                    norletraUserExpiryDate = DateTime.Now.AddDays(-1);
                 }
 
 
@@ -249,7 +249,7 @@ namespace CTestApp
                         existingStaffRecord.ActivationDate,
                         true,
                         "",
-                        norletraUserActivationDate,
+                        norletraUserExpiryDate,
                         null);
 
 
@@ -289,7 +289,7 @@ namespace CTestApp
                         3,
                         true,
                         "",
-                        norletraUserActivationDate,
+                        norletraUserExpiryDate,
                         null,
                         null);
 
