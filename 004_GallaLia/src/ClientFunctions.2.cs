@@ -503,9 +503,9 @@ namespace GallaLia
             {
                 streamWriter.Close();
                 var response = (HttpWebResponse)webRequest.GetResponse();
-                using (var training_lsvw_view = new StreamReader(response.GetResponseStream()))
+                using (var streamReader = new StreamReader(response.GetResponseStream()))
                 {
-                    var statusText = training_lsvw_view.ReadToEnd();
+                    var statusText = streamReader.ReadToEnd();
                     Dictionary<string, string> results = JsonConvert.DeserializeObject<Dictionary<string, string>>(statusText);
                     return results;
                 }
