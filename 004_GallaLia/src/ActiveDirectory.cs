@@ -34,9 +34,7 @@ namespace GallaLia
                 HttpWebRequest webRequest = Helpers.CreateWebRequestNoAuth(baseUrl, "POST", "/PerformADSSOAuth", true);
                 webRequest = Helpers.WriteToWebRequest(webRequest, adssoData);
 
-                string result = Helpers.RunWebRequest<string>(webRequest);
-
-                return result;
+                return Helpers.RunWebRequest<string>(webRequest);
             }
         }
 
@@ -49,18 +47,14 @@ namespace GallaLia
             HttpWebRequest webRequest = Helpers.CreateWebRequestNoAuth(baseUrl, "POST", "/PerformADAuth", true);
             webRequest = Helpers.WriteToWebRequest(webRequest, adData);
 
-            string result = Helpers.RunWebRequest<string>(webRequest);
-
-            return result;
+            return Helpers.RunWebRequest<string>(webRequest);
         }
 
         public static List<ADUserResponse> GetADUsers(NetworkInfo networkInfo, string distinguishedNameFilter)
         {
             HttpWebRequest webRequest = Helpers.CreateWebRequest(networkInfo, "GET", "/GetADUsers?distinguishedNameFilterString=" + WebUtility.UrlEncode(distinguishedNameFilter), true);
 
-            List<ADUserResponse> response = Helpers.RunWebRequest<List<ADUserResponse>>(webRequest);
-
-            return response;
+            return Helpers.RunWebRequest<List<ADUserResponse>>(webRequest);
         }
     }
 }

@@ -506,8 +506,7 @@ namespace GallaLia
                 using (var streamReader = new StreamReader(response.GetResponseStream()))
                 {
                     var statusText = streamReader.ReadToEnd();
-                    Dictionary<string, string> results = JsonConvert.DeserializeObject<Dictionary<string, string>>(statusText);
-                    return results;
+                    return JsonConvert.DeserializeObject<Dictionary<string, string>>(statusText);
                 }
             }
         }

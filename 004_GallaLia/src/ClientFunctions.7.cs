@@ -68,8 +68,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<Notification> Notification = JsonConvert.DeserializeObject<List<Notification>>(result);
-                return Notification;
+                return JsonConvert.DeserializeObject<List<Notification>>(result);
             }
         }
 
@@ -155,8 +154,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<NotificationHistory> NotHist = JsonConvert.DeserializeObject<List<NotificationHistory>>(result);
-                return NotHist;
+                return JsonConvert.DeserializeObject<List<NotificationHistory>>(result);
             }
         }
 
@@ -215,8 +213,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<SelvoNia.Structures.RecurringClub> recurringClubs = JsonConvert.DeserializeObject<List<SelvoNia.Structures.RecurringClub>>(result);
-                return recurringClubs;
+                return JsonConvert.DeserializeObject<List<SelvoNia.Structures.RecurringClub>>(result);
             }
         }
 
@@ -381,8 +378,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<ClubActions> allClubs = JsonConvert.DeserializeObject<List<ClubActions>>(result);
-                return allClubs;
+                return JsonConvert.DeserializeObject<List<ClubActions>>(result);
             }
         }
 
@@ -469,8 +465,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<Incident> Incidents = JsonConvert.DeserializeObject<List<Incident>>(result);
-                return Incidents;
+                return JsonConvert.DeserializeObject<List<Incident>>(result);
             }
         }
 
@@ -520,8 +515,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<Incident> Incidents = JsonConvert.DeserializeObject<List<Incident>>(result);
-                return Incidents;
+                return JsonConvert.DeserializeObject<List<Incident>>(result);
             }
         }
 
@@ -545,8 +539,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<string> IncTypes = JsonConvert.DeserializeObject<List<string>>(result);
-                return IncTypes;
+                return JsonConvert.DeserializeObject<List<string>>(result);
             }
         }
 
@@ -570,8 +563,7 @@ namespace GallaLia
             using (var streamReader = new StreamReader(httpResponse.GetResponseStream()))
             {
                 var result = streamReader.ReadToEnd();
-                List<string> IncLocs = JsonConvert.DeserializeObject<List<string>>(result);
-                return IncLocs;
+                return JsonConvert.DeserializeObject<List<string>>(result);
             }
         }
 

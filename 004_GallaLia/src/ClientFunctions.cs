@@ -23,52 +23,40 @@ namespace GallaLia
         public static string GetCurrentDatabaseName(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequestNoAuth(networkInfo, "GET", "GetCurrentDatabaseName", true);
-            string sRetVal = Helpers.WebRequestResult(request);
-
-            return sRetVal;
+            return Helpers.WebRequestResult(request);
         }
 
         public static List<string> GetOrganisationalUnits(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetOrganisationalUnits", true);
 
-           var RetVal = Helpers.RunWebRequest<List<string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<string>>(request);
         }
 
         public static string GetUserNameFromToken(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetUserNameFromToken", true);
-            var RetVal = Helpers.RunWebRequest<string>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static Dictionary<string, string> AddUser(NetworkInfo networkInfo, NorleTraUser userObject)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "AddUser", true);          
             Helpers.WriteToWebRequest(request, userObject);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> UpdateReleaseNotes(NetworkInfo networkInfo, string DBSID, string Url)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateReleaseNotes/" + DBSID + "/" + EscapePathSegment(Url), true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static string getStatus(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequestNoAuth(networkInfo, "GET", "status", true);
 
-            string sRetVal = Helpers.WebRequestResult(request);
-
-            return sRetVal;
+            return Helpers.WebRequestResult(request);
         }
 
         public static List<ExtendedVisitorDetails> getVisitorDetailsByDate(NetworkInfo networkInfo, DateTime startDate, DateTime finishDate, bool returnEvents, bool returnAnswers, bool reverseDate, string siteId)
@@ -78,9 +66,7 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "getVisitorDetailsByDate/" + sDateStart + "/" + sDateEnd 
                 + "/" + returnEvents.ToString() + "/" + returnAnswers.ToString() + "/" + reverseDate + "/" + siteId, true);
-            var RetVal = Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
         }
 
         public static List<ExtendedVisitorDetails> getVisitorDetailsByDateImg(NetworkInfo networkInfo, DateTime startDate, DateTime finishDate, bool returnEvents, bool returnAnswers, bool reverseDate, string siteId)
@@ -90,17 +76,13 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "getVisitorDetailsByDateImg/" + sDateStart + "/" + sDateEnd
                 + "/" + returnEvents.ToString() + "/" + returnAnswers.ToString() + "/" + reverseDate + "/"+siteId, true);
-            var RetVal = Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
         }
 
         public static List<ExtendedVisitorDetails> getCurrentlySignedInVisitors(NetworkInfo networkInfo, bool returnEvents, bool returnAnswers, string siteId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "getCurrentlySignedInVisitors/" + returnEvents.ToString() + "/" + returnAnswers.ToString() + "/" + siteId, true);
-            var RetVal = Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<ExtendedVisitorDetails>>(request);
         }
 
         public static async Task<DateTime?> GetLatestVisitorSignInTimeByDBSIDAsync(NetworkInfo networkInfo, Guid dbsID)
@@ -131,9 +113,7 @@ namespace GallaLia
         public static List<BasicVisitorDetails> VisitorsNamed(NetworkInfo networkInfo, String match)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "VisitorsNamed/" + EscapePathSegment(match), true);
-            var RetVal = Helpers.RunWebRequest<List<BasicVisitorDetails>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<BasicVisitorDetails>>(request);
         }
 
         public static Dictionary<string, string> addVisitorPhoto(NetworkInfo networkInfo, VisitorImage imageObject)
@@ -141,18 +121,14 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "addVisitorPhoto", true);
             request = Helpers.WriteToWebRequest(request, imageObject);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> GetVisitorPhoto(NetworkInfo networkInfo, string visitorId, bool Thumbnail)
         {
             
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetVisitorPhoto/" + visitorId + "/" + Thumbnail, true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static List<VisitorImage> GetVisitorPhotos(NetworkInfo networkInfo, getVisitorPhotosRequest request)
@@ -160,27 +136,21 @@ namespace GallaLia
 
             HttpWebRequest r = Helpers.CreateWebRequest(networkInfo, "POST", "GetVisitorPhotos", true);
             r = Helpers.WriteToWebRequest(r, request);
-            var RetVal = Helpers.RunWebRequest<List<VisitorImage>>(r);
-
-            return RetVal;
+            return Helpers.RunWebRequest<List<VisitorImage>>(r);
         }
 
         public static Dictionary<string, string> GetSetting(NetworkInfo networkInfo, string settingName)
         {
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetSetting/" + settingName, true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> DelSetting(NetworkInfo networkInfo, string settingName)
         {
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "DelSetting/" + settingName, true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static NorleTraUser SetUserPermission(NetworkInfo networkInfo, NorleTraUser user, string permission, string pvalue)
@@ -188,26 +158,20 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SetUserPermission/" + permission + "/" + pvalue, true);
             request = Helpers.WriteToWebRequest(request, user);
-            var RetVal = Helpers.RunWebRequest<NorleTraUser>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<NorleTraUser>(request);
         }
 
         public static Dictionary<string, string> SetUserPassword(NetworkInfo networkInfo, string currentPassword, string newPassword)
         {
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SetUserPassword/" + EscapePathSegment(currentPassword) + "/" + EscapePathSegment(newPassword), true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static bool StartSync(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "StartSync", true);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static bool MasterEventFromSlave(NetworkInfo networkInfo, DBSEvent DBSEvent)
@@ -215,9 +179,7 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "MasterEventFromSlave", true);
             request = Helpers.WriteToWebRequest(request, DBSEvent);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static bool SlaveEventFromMaster(NetworkInfo networkInfo, DBSEvent DBSEvent)
@@ -225,103 +187,79 @@ namespace GallaLia
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SlaveEventFromMaster", true);
             request = Helpers.WriteToWebRequest(request, DBSEvent);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static Dictionary<string, string> setUserDetails(NetworkInfo networkInfo, NorleTraUser user)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "setUserDetails", true);
             request = Helpers.WriteToWebRequest(request, user);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> DeleteUser(NetworkInfo networkInfo, string UserId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "DeleteUser/" + UserId, true);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> SuspendUser(NetworkInfo networkInfo, NorleTraUser user, bool suspend)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SuspendUser/" + suspend.ToString(), true);
             request = Helpers.WriteToWebRequest(request, user);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static string GetSecurityToken(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetSecurityToken", true);
-            var RetVal = Helpers.RunWebRequest<string>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static bool BackupDatabase(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "BackupDatabase", true);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static bool IsDatabaseBackupRunning(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequestNoAuth(networkInfo, "GET", "IsDatabaseBackupRunning", true);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static bool CheckAuthentication(CRNetworkInfo networkInfo, string PartnerID, string DeviceID)
         {
             HttpWebRequest request = Helpers.CreateWebRequestNoAuth(networkInfo.baseUrl, "POST", "CheckAuthentication", true);
             request = Helpers.WriteToWebRequest(request, networkInfo);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static bool isUp(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "isUp", true);
-            var RetVal = Helpers.RunWebRequest<bool>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<bool>(request);
         }
 
         public static Dictionary<string, string> SendEmailRequest(NetworkInfo networkInfo, MailRequest emreq)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SendEmailRequest", true);
             request = Helpers.WriteToWebRequest(request, emreq);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> SignInVisitor(NetworkInfo networkInfo, ExtendedVisitorDetails user)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SignInVisitor", true);
             request = Helpers.WriteToWebRequest(request, user);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> SignVisitorOut(NetworkInfo networkInfo, ExtendedVisitorDetails user)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SignVisitorOut", true);
             request = Helpers.WriteToWebRequest(request, user);
-            var RetVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static ExtendedVisitorDetails GetVisitorDetailsById(NetworkInfo networkInfo,
@@ -330,168 +268,140 @@ namespace GallaLia
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetVisitorDetailsById/" +
                                                                                   visitorId + "/" + returnEvents +
                                                                                   "/" + returnAnswers, true);
-            var retVal = Helpers.RunWebRequest<ExtendedVisitorDetails>(request);
-            return retVal;
+            return Helpers.RunWebRequest<ExtendedVisitorDetails>(request);
         }
 
         public static NorleTraUser GetUser(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetUser", true);
 
-            var RetVal = Helpers.RunWebRequest<NorleTraUser>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<NorleTraUser>(request);
         }
 
         public static NorleTraUser GetUserByID(NetworkInfo networkInfo, String DBSID)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetUserByID/" + DBSID, true);
 
-            var RetVal = Helpers.RunWebRequest<NorleTraUser>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<NorleTraUser>(request);
         }
 
         public static NorleTraUser GetUserByEmail(NetworkInfo networkInfo, String Email)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetUserByEmail/" + Email, true);
 
-            var RetVal = Helpers.RunWebRequest<NorleTraUser>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<NorleTraUser>(request);
         }
 
         public static Boolean ResetPassword(NetworkInfo networkInfo, string username, string password, string code)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "ResetPassword/" + EscapePathSegment(username) + "/" + EscapePathSegment(password) + "/" + EscapePathSegment(code), true);
 
-            var RetVal = Helpers.RunWebRequest<Boolean>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Boolean>(request);
         }
 
         public static Boolean SendPasswordReset(NetworkInfo networkInfo, string username, string key)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SendPasswordReset/"+ EscapePathSegment(username) + "/" + EscapePathSegment(key), true);
-            var retVal = Helpers.RunWebRequest<Boolean>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Boolean>(request);
         }
 
         public static Boolean CheckPasswordReset(NetworkInfo networkInfo, string username, string code)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CheckPasswordReset/"+ EscapePathSegment(username) + "/" + EscapePathSegment(code), true);
-            var retVal = Helpers.RunWebRequest<Boolean>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Boolean>(request);
         }
 
         public static string GetNewEngineersAccessCode(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetNewEngineersAccessCode", true);
-            var retVal = Helpers.RunWebRequest<string>(request);
-            return retVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static Boolean CheckCore(NetworkInfo networkInfo, string CoreID)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CheckCore/" + CoreID, true);
 
-            var RetVal = Helpers.RunWebRequest<Boolean>(request);
-
-            return RetVal;
+            return Helpers.RunWebRequest<Boolean>(request);
         }
 
         public static List<string> GetEvacReports(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetEvacReports", true);
-            var retVal = Helpers.RunWebRequest<List<string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<string>>(request);
         }
 
         public static string CreateEvacID(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CreateEvacID", true);
-            var retVal = Helpers.RunWebRequest<string>(request);
-            return retVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static List<CustomQuestions> GetQuestions(NetworkInfo networkInfo, bool IncludeActiveForVisitors, bool IncludeRetired)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetQuestions/" + IncludeActiveForVisitors.ToString() + "/" + IncludeRetired.ToString(), true);
 
-            var retVal = Helpers.RunWebRequest<List<CustomQuestions>>(request);
-
-            return retVal;
+            return Helpers.RunWebRequest<List<CustomQuestions>>(request);
         }
 
         public static Dictionary<string, string> AddAnswer(NetworkInfo networkInfo, CustomAnswers bodycontent)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "AddAnswer", true);
             request = Helpers.WriteToWebRequest(request, bodycontent);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static string SignVisitorBackIn(NetworkInfo networkInfo, string visitorId, string partnerId, string deviceId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "SignVisitorBackIn/"+visitorId, true);
-            var retVal = Helpers.RunWebRequest<string>(request);
-            return retVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static string CreateNewClub(NetworkInfo networkInfo, CRClubInfo club, string partnerId, string deviceId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "CreateNewClub/"+ club, true);
-            var retVal = Helpers.RunWebRequest<string>(request);
-            return retVal;
+            return Helpers.RunWebRequest<string>(request);
         }
 
         public static Dictionary<string, string> SignVisitorInAgain(NetworkInfo networkInfo, string visitorId, string Location, string siteId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "SignVisitorInAgain/"+visitorId+ "/"+Location+"/"+siteId, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> UpdateComments(NetworkInfo networkInfo, string Guid, string Comments)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "UpdateComments/" + Guid +"/"+ EscapePathSegment(Comments), true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> ChangeScanCode(NetworkInfo networkInfo, string UserID, string ScanCode)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "ChangeScanCode/" + UserID + "/" + ScanCode, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> DeleteVisitor(NetworkInfo networkInfo, string visitorId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "DeleteVisitor/"+ visitorId, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> DeleteVisitorActivity(NetworkInfo networkInfo, string visitorId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "DeleteVisitorActivity/" + visitorId, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static ScanInfo IdentifyScanCode(NetworkInfo networkInfo, string ScanCode)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "IdentifyScanCode/"+ ScanCode, true);
-            var retVal = Helpers.RunWebRequest<ScanInfo>(request);
-            return retVal;
+            return Helpers.RunWebRequest<ScanInfo>(request);
         }
 
         public static Dictionary<string, string> DeleteScanCode(NetworkInfo networkInfo, string ScanCode)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "DELETE", "DeleteScanCode/"+ ScanCode, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static async Task<Boolean> DeleteScancodesAsync(NetworkInfo networkInfo, IEnumerable<string> scanIds)
@@ -504,15 +414,13 @@ namespace GallaLia
         public static List<ScanInfo> GetScanCodesByUserID(NetworkInfo networkInfo, string UserId)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetScanCodesByUserID/"+ UserId, true);
-            var retVal = Helpers.RunWebRequest<List<ScanInfo>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<ScanInfo>>(request);
         }
 
         public static List<ScanInfo> ListAllScanCodes(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "ListAllScanCodes", true);
-            var retVal = Helpers.RunWebRequest<List<ScanInfo>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<ScanInfo>>(request);
         }
 
         public static async Task<List<ScanInfo>> ListAllScanCodesAsync(NetworkInfo networkInfo)
@@ -524,30 +432,26 @@ namespace GallaLia
         public static Dictionary<string, string> GetAllSettings(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetAllSettings", true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> WriteLog(NetworkInfo networkInfo, LogEntry logEntry)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "WriteLog", true);
             request = Helpers.WriteToWebRequest(request, logEntry);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static List<DBSRecord> GetBasicDBSDetails(NetworkInfo networkInfo, bool IncludeStaff, bool IncludeNonStaff, bool IncludeDisabled, bool IncludeImages)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetBasicDBSDetails/" + IncludeStaff.ToString() + "/" + IncludeNonStaff.ToString() + "/" + IncludeDisabled.ToString() + "/"+ IncludeImages.ToString(), true);
-            var retVal = Helpers.RunWebRequest<List<DBSRecord>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<DBSRecord>>(request);
         }
 
         public static List<DBSRecord> GetDBSCurrentlySignedIn(NetworkInfo networkInfo)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetDBSCurrentlySignedIn", true);
-            var retVal = Helpers.RunWebRequest<List<DBSRecord>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<DBSRecord>>(request);
         }
 
         public static async Task<List<DBSRecord>> GetDBSCurrentlySignedInAsync(NetworkInfo networkInfo)
@@ -559,8 +463,7 @@ namespace GallaLia
         public static DBSRecord GetBasicDBSRecord(NetworkInfo networkInfo, string DBSID)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetBasicDBSRecord/" + DBSID, true);
-            var retVal = Helpers.RunWebRequest<DBSRecord>(request);
-            return retVal;
+            return Helpers.RunWebRequest<DBSRecord>(request);
         }
 
         public static List<DBSExtendedRecord> ObtainExtendedDBSRecordsByDateLastModified(NetworkInfo networkInfo, bool IncludeStaff, bool IncludeNonStaff, DateTime DateLastModified)
@@ -568,52 +471,45 @@ namespace GallaLia
             string sDateLastModified = System.Net.WebUtility.HtmlEncode(DateLastModified.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture));
 
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "ObtainExtendedDBSRecordsByDateLastModified/" + IncludeStaff.ToString() + "/" + IncludeNonStaff.ToString() + "/" + sDateLastModified, true);
-            var retVal = Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
         }
 
         public static List<DBSExtendedRecord> GetExtendedDBSRecords(NetworkInfo networkInfo, bool IncludeStaff, bool IncludeNonStaff, bool IncludeDisabled)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetExtendedDBSRecords/" + IncludeStaff.ToString() + "/" + IncludeNonStaff.ToString() + "/" + IncludeDisabled.ToString(), true);
-            var retVal = Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
         }
 
         public static List<DBSExtendedRecord> GetExtendedDBSRecordsImg(NetworkInfo networkInfo, bool IncludeStaff, bool IncludeNonStaff, bool IncludeDisabled)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "GetExtendedDBSRecordsImg/" + IncludeStaff.ToString() + "/" + IncludeNonStaff.ToString() + "/" + IncludeDisabled.ToString(), true);
-            var retVal = Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<DBSExtendedRecord>>(request);
         }
 
         public static Dictionary<string, string> AddFingerPrint(NetworkInfo networkInfo, FingerPrintInfo FP)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "AddFingerPrint", true);
             request = Helpers.WriteToWebRequest(request, FP);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static Dictionary<string, string> DeleteFingerPrint(NetworkInfo networkInfo, string UserID)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "DELETE", "DeleteFingerPrint/" + UserID, true);
-            var retVal = Helpers.RunWebRequest<Dictionary<string, string>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<Dictionary<string, string>>(request);
         }
 
         public static List<FingerPrintInfo> ListFingerprints(NetworkInfo networkInfo, string UserID)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "GET", "ListFingerprints/" + UserID, true);
-            var retVal = Helpers.RunWebRequest<List<FingerPrintInfo>>(request);
-            return retVal;
+            return Helpers.RunWebRequest<List<FingerPrintInfo>>(request);
         }
 
         public static FingerPrintResponse IdentifyUserBasedOnFingerPrint(NetworkInfo networkInfo, string FPData)
         {
             HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST", "IdentifyUserBasedOnFingerPrint", true);
             request = Helpers.WriteToWebRequest(request, FPData);
-            var retVal = Helpers.RunWebRequest<FingerPrintResponse>(request);
-            return retVal;
+            return Helpers.RunWebRequest<FingerPrintResponse>(request);
         }
     }
 }

@@ -35,7 +35,7 @@ namespace GallaLia.Company
 
 		public static Dictionary<string, string> AddExtendedCompany(NetworkInfo networkInfo, ExtendedCompany extendedCompany)
 		{
-			HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "PUT", "AddExtendedCompany".FormatWith(), true);
+			HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "PUT", "AddExtendedCompany", true);
 			Helpers.WriteToWebRequest(request, extendedCompany);
 
 			return Helpers.GetResult<Dictionary<string, string>>(request);
