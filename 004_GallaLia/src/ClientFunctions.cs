@@ -134,9 +134,9 @@ namespace GallaLia
         public static List<VisitorImage> GetVisitorPhotos(NetworkInfo networkInfo, getVisitorPhotosRequest request)
         {
 
-            HttpWebRequest r = Helpers.CreateWebRequest(networkInfo, "POST", "GetVisitorPhotos", true);
-            r = Helpers.WriteToWebRequest(r, request);
-            return Helpers.RunWebRequest<List<VisitorImage>>(r);
+            HttpWebRequest httpWebRequest = Helpers.CreateWebRequest(networkInfo, "POST", "GetVisitorPhotos", true);
+            httpWebRequest = Helpers.WriteToWebRequest(httpWebRequest, request);
+            return Helpers.RunWebRequest<List<VisitorImage>>(httpWebRequest);
         }
 
         public static Dictionary<string, string> GetSetting(NetworkInfo networkInfo, string settingName)
