@@ -574,8 +574,7 @@ namespace GallaLia
         /// <returns>On success, returns created activity ID</returns>
         public static Dictionary<string, string> AddGroupTrackingActivity(NetworkInfo networkInfo, GroupTrackingActivity Activity)
         {
-            HttpWebRequest request = null;
-            request = Helpers.CreateWebRequest(networkInfo, "POST",
+            HttpWebRequest request = Helpers.CreateWebRequest(networkInfo, "POST",
                                               "AddGroupTrackingActivity", true);
             request = Helpers.WriteToWebRequest(request, Activity);
             return Helpers.RunWebRequest<Dictionary<string, string>>(request);
